@@ -1,0 +1,53 @@
+using System.Collections.Generic;
+using System.Linq;
+
+namespace VALRETIA.SETool.CamModeler.CAM
+{
+    internal class ToleranceViewQuery
+    {
+        public static int GetCamEnabledCount(Dictionary<string, ToleranceView> toleranceViews)
+        {
+            System.Func<ToleranceView, bool> predicate = (ToleranceView kv) =>
+            {
+                return kv.IsCamUsable;
+            };
+
+            return toleranceViews.Values.Where(predicate).Count();
+        }
+
+        public static int GetCamSelectedCount(Dictionary<string, ToleranceView> toleranceViews)
+        {
+            System.Func<ToleranceView, bool> predicate = (ToleranceView kv) =>
+            {
+                return kv.IsSelected;
+            };
+
+            return toleranceViews.Values.Where(predicate).Count();
+        }
+
+        public static bool FindIfDifferentCalcTypesExist(Dictionary<string, ToleranceView> toleranceViews)
+        {
+            bool first = false;
+            ToolOptionValues.ETypeOfCalculation firstCalc = ToolOptionValues.ETypeOfCalculation.noCalc;
+
+            foreach (ToleranceView tolView in toleranceViews.Values)
+            {
+                if (tolView.IsCamUsable && tolView.IsSelected)
+                {
+                    if (!first)
+                    {
+                        first = true;
+                        firstCalc = tolView.CalculationOption;
+                    }
+
+                    if (tolView.CalculationOption != firstCalc)
+                    {
+                        return true;
+                    }
+                }
+            }
+
+            return false;
+        }
+    }
+}
