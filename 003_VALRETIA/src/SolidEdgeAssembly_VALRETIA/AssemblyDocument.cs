@@ -1,6 +1,5 @@
 namespace SolidEdgeAssembly_VALRETIA
 {
-    [global::System.Runtime.InteropServices.TypeIdentifierAttribute("00020811-0000-0000-C000-000000000046", "SolidEdgeAssembly_VALRETIA.AssemblyDocument")]
     [global::System.Runtime.InteropServices.ComImport()]
     [global::System.Runtime.InteropServices.GuidAttribute("00C6BF00-483B-11CE-951A-08003601BE52")]
     [global::System.Runtime.InteropServices.InterfaceTypeAttribute(global::System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIDispatch)]

@@ -2,7 +2,6 @@ namespace SolidEdgeAssembly_VALRETIA
 {
     using System;
     using System.Collections;
-    [global::System.Runtime.InteropServices.TypeIdentifierAttribute("7AD88CC9-E2F4-11D2-BED3-080036B4D502", "SolidEdgeAssembly_VALRETIA.Occurrences")]
     [global::System.Reflection.DefaultMemberAttribute("Item")]
     [global::System.Runtime.InteropServices.ComImport()]
     [global::System.Runtime.InteropServices.GuidAttribute("7AD88CC9-E2F4-11D2-BED3-080036B4D502")]

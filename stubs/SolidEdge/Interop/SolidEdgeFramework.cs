@@ -1,0 +1,129 @@
+// Stand-in for Solid Edge's framework interop (renamed SolidEdgeFramework_VALRETIA): only the types,
+// members and enum names the project's code uses. The classes behind them are in StandIn/.
+using System;
+using System.Collections;
+
+namespace SolidEdgeFramework_VALRETIA
+{
+    public enum SeConnectMode { seConnectAtStartup = 0, seConnectByUser = 1, seConnectExternally = 2 }
+
+    public enum SeDisconnectMode { seDisconnectAtShutdown = 0, seDisconnectByUser = 1, seDisconnectExternally = 2 }
+
+    public enum SeControlType { seControlTypeCommandBarButton = 1 }
+
+    public enum DocumentTypeConstants
+    {
+        igUnknownDocument = 0, igPartDocument = 1, igDraftDocument = 2, igAssemblyDocument = 3,
+        igSheetMetalDocument = 4, igSyncPartDocument = 8, igSyncSheetMetalDocument = 9, igSyncAssemblyDocument = 10
+    }
+
+    /// <summary>What Solid Edge calls on an add-in it loads.</summary>
+    public interface ISolidEdgeAddIn
+    {
+        void OnConnection(object Application, SeConnectMode ConnectMode, AddIn AddInInstance);
+        void OnConnectToEnvironment(string EnvCatID, object pEnvironmentDispatch, bool bFirstTime);
+        void OnDisconnection(SeDisconnectMode DisconnectMode);
+    }
+
+    public interface Application
+    {
+        string Version { get; }
+        bool Visible { get; set; }
+        object ApplicationEvents { get; }
+        object ActiveDocument { get; }
+        Documents Documents { get; }
+        Environments Environments { get; }
+        string ActiveEnvironment { get; }
+        void Quit();
+    }
+
+    public interface Documents : IEnumerable
+    {
+        int Count { get; }
+        object Item(object Index);
+        object Open(string Filename, object DocRelationAutoServer = null, object AltPath = null,
+            object RecognizeFeaturesIfPartTemplate = null, object RevisionRuleOption = null,
+            object StopFileOpenIfRevisionRuleNotApplicable = null);
+        void Close();
+    }
+
+    public interface SolidEdgeDocument
+    {
+        string Name { get; }
+        string FullName { get; }
+        string Path { get; }
+        object Application { get; }
+        DocumentTypeConstants Type { get; }
+        void Save();
+        void Close(object SaveChanges = null, object FileName = null, object RouteWorkbook = null);
+    }
+
+    public interface Environments : IEnumerable
+    {
+        int Count { get; }
+        Environment Item(object Index);
+    }
+
+    public interface Environment
+    {
+        string Name { get; }
+        string CATID { get; }
+        CommandBars CommandBars { get; }
+    }
+
+    public interface CommandBars
+    {
+        CommandBarButton FindControl(SeControlType Type, object Id, object Tag, object Visible);
+    }
+
+    public interface CommandBarButton
+    {
+        void LoadFace(string FileName);
+        int Style { get; set; }
+        string HelpFile { get; set; }
+        int HelpContextId { get; set; }
+    }
+
+    public interface AddIn
+    {
+        object Application { get; }
+        string Description { get; set; }
+        int GuiVersion { get; set; }
+        string GUID { get; }
+    }
+
+    public interface ISEAddInEx
+    {
+        void SetAddInInfo(int InstanceHandle, string EnvironmentCatID, string CategoryName, int IDColorBitmapMedium,
+            int IDColorBitmapLarge, int IDMonochromeBitmapMedium, int IDMonochromeBitmapLarge, int NumberOfCommands,
+            ref Array CommandNames, ref Array CommandIDs);
+        CommandBarButton AddCommandBarButton(string EnvironmentCatID, string CommandBarName, int CommandID);
+    }
+
+    /// <summary>The add-in's command sink, advised through the add-in object's connection point.</summary>
+    public interface ISEAddInEventsEx
+    {
+        void OnCommand(int CommandID);
+        void OnCommand1(int CommandID);
+        void OnCommandUpdateUI(int CommandID, ref int CommandFlags, ref string MenuItemText, ref int BitmapID);
+        void OnCommandUpdateUI1(int CommandID, ref int CommandFlags, ref string MenuItemText, ref int BitmapID);
+        void OnCommandHelp(int hFrameWnd, int HelpCommandID, int CommandID);
+        void OnCommandHelp1(int hFrameWnd, int HelpCommandID, int CommandID);
+        void OnCommandOnLineHelp(int HelpCmdID, int CmdID, ref string HelpURL);
+    }
+
+    public delegate void ISEApplicationEvents_AfterEnvironmentActivateEventHandler(object theEnvironment);
+    public delegate void ISEApplicationEvents_DocumentEventHandler(object theDocument);
+    public delegate void ISEApplicationEvents_CommandEventHandler(int theCommandID);
+
+    public interface ISEApplicationEvents_Event
+    {
+        event ISEApplicationEvents_AfterEnvironmentActivateEventHandler AfterEnvironmentActivate;
+        event ISEApplicationEvents_DocumentEventHandler BeforeDocumentSave;
+        event ISEApplicationEvents_DocumentEventHandler AfterDocumentSave;
+        event ISEApplicationEvents_DocumentEventHandler AfterActiveDocumentChange;
+        event ISEApplicationEvents_DocumentEventHandler AfterDocumentOpen;
+        event ISEApplicationEvents_CommandEventHandler BeforeCommandRun;
+        event ISEApplicationEvents_CommandEventHandler AfterCommandRun;
+    }
+}

@@ -1,0 +1,81 @@
+// Stand-in for the Solid Edge application object (the host is not rebuilt): version, documents kept as
+// XML files, environments, application events. VB's CreateObject("SolidEdge.Application") finds it by its ProgId.
+using System;
+using System.Runtime.InteropServices;
+using SolidEdgeFramework_VALRETIA;
+
+namespace SolidEdge.StandIn
+{
+    [ProgId("SolidEdge.Application")]
+    [ComVisible(true)]
+    public class StandInApplication : SolidEdgeFramework_VALRETIA.Application
+    {
+        public const string StandInVersion = "224.0.5.12";
+
+        private readonly StandInDocuments _documents;
+        private readonly StandInEnvironments _environments = new StandInEnvironments();
+        private string _activeEnvironment = StandInEnvironments.ApplicationName;
+
+        public StandInApplication()
+        {
+            _documents = new StandInDocuments(this);
+            Events = new StandInApplicationEvents();
+        }
+
+        public string Version { get; set; } = StandInVersion;
+        public bool Visible { get; set; }
+        public bool DisplayAlerts { get; set; } = true;
+        public bool Quitted { get; private set; }
+
+        /// <summary>The object that raises the application events.</summary>
+        public StandInApplicationEvents Events { get; }
+        public object ApplicationEvents => Events;
+
+        public Documents Documents => _documents;
+        public StandInDocuments StandInDocuments => _documents;
+        public object ActiveDocument => _documents.Active;
+
+        public Environments Environments => _environments;
+        public string ActiveEnvironment => _activeEnvironment;
+
+        /// <summary>Switches the active environment and raises AfterEnvironmentActivate when it changes.</summary>
+        public void ActivateEnvironment(string name)
+        {
+            if (name == _activeEnvironment) return;
+            _activeEnvironment = name;
+            Events.RaiseAfterEnvironmentActivate(_environments.Item(name));
+        }
+
+        /// <summary>The environment a document is edited in, "Application" without one.</summary>
+        internal void ActivateEnvironmentFor(StandInDocument doc)
+        {
+            ActivateEnvironment(doc == null ? StandInEnvironments.ApplicationName : doc.EnvironmentName);
+        }
+
+        public void Quit()
+        {
+            _documents.CloseAll();
+            Quitted = true;
+        }
+    }
+
+    /// <summary>Raises the application events from what happens in the stand-in.</summary>
+    public class StandInApplicationEvents : ISEApplicationEvents_Event
+    {
+        public event ISEApplicationEvents_AfterEnvironmentActivateEventHandler AfterEnvironmentActivate;
+        public event ISEApplicationEvents_DocumentEventHandler BeforeDocumentSave;
+        public event ISEApplicationEvents_DocumentEventHandler AfterDocumentSave;
+        public event ISEApplicationEvents_DocumentEventHandler AfterActiveDocumentChange;
+        public event ISEApplicationEvents_DocumentEventHandler AfterDocumentOpen;
+        public event ISEApplicationEvents_CommandEventHandler BeforeCommandRun;
+        public event ISEApplicationEvents_CommandEventHandler AfterCommandRun;
+
+        internal void RaiseAfterEnvironmentActivate(object env) => AfterEnvironmentActivate?.Invoke(env);
+        internal void RaiseBeforeDocumentSave(object doc) => BeforeDocumentSave?.Invoke(doc);
+        internal void RaiseAfterDocumentSave(object doc) => AfterDocumentSave?.Invoke(doc);
+        internal void RaiseAfterActiveDocumentChange(object doc) => AfterActiveDocumentChange?.Invoke(doc);
+        internal void RaiseAfterDocumentOpen(object doc) => AfterDocumentOpen?.Invoke(doc);
+        internal void RaiseBeforeCommandRun(int id) => BeforeCommandRun?.Invoke(id);
+        internal void RaiseAfterCommandRun(int id) => AfterCommandRun?.Invoke(id);
+    }
+}
