@@ -159,7 +159,7 @@ Class InternetHelper
         If Major <= 0 Then
             Return ""
         End If
-        Dim vUrl = String.Format(VALRETIA_URL_PBUTOOLS, Major)
+        Dim vUrl = String.Format(If(Commands.m_AddinTools.VersionListURL <> "", Commands.m_AddinTools.VersionListURL, VALRETIA_URL_PBUTOOLS), Major)
         Dim tmpFilename As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\valretiaVers.txt"
         Try
             'Vorhandene Textdatei löschen, dann reinigen wir vorher mal c:\temp 

@@ -421,7 +421,7 @@ Public Class VALRETIAAddin
                     Dim NewVersion As String = ""
                     Dim NewSeVersion As String = ""
 
-                    If (NewVersionAvailable(m_AddinTools.SetupVersion, m_AddinTools.SEVersion, NewVersion, NewSeVersion)) Then
+                    If (InternetHelper.NewVersionAvailable(m_AddinTools.SetupVersion, m_AddinTools.SEVersion, NewVersion, NewSeVersion)) Then
                         logger.InfoFormat("New version is available: Tools={0}, Solid Edge={1}", NewVersion, NewSeVersion)
                         _VersionUpdateShown = True
                         Dim vDialog As VersionDialog = New VersionDialog()

@@ -16,7 +16,7 @@ Class VersionDialog
     Private Sub VersionDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ChkHideThisDialog.Text = Commands.m_NLS.GetNLString("VALRETIAToolsAddin.HideVersionDialog")
         ' When both are set, the CAD update notice takes precedence over the add-in release.
-        If Not String.IsNullOrEmpty(NewSeVersion) Then
+        If Not String.IsNullOrEmpty(NewSeVersion) AndAlso NewSeVersion <> "?" Then
             LblVALRETIALink.Text = Commands.m_NLS.GetNLString("VALRETIAToolsAddin.DownLoadLinkSE")
             TxtVersionInfo.Text = Commands.m_NLS.GetNLString("VALRETIAToolsAddin.NewerSEVersionDetected", NewSeVersion)
         Else

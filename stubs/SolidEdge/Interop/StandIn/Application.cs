@@ -20,6 +20,8 @@ namespace SolidEdge.StandIn
         {
             _documents = new StandInDocuments(this);
             Events = new StandInApplicationEvents();
+            // An installed Solid Edge has its user settings key; add-ins add to it (e.g. start page links).
+            Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\Siemens\Solid Edge\Version 224")?.Close();
         }
 
         public string Version { get; set; } = StandInVersion;
