@@ -7,6 +7,7 @@ using SolidEdgePart_VALRETIA;
 using CommandLine;
 
 using VALRETIA.SolidEdge.Basic;
+using Environment = System.Environment;
 
 namespace GenerateCamModel
 {

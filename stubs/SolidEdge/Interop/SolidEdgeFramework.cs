@@ -35,6 +35,9 @@ namespace SolidEdgeFramework_VALRETIA
         Environments Environments { get; }
         string ActiveEnvironment { get; }
         void Quit();
+        bool DisplayAlerts { get; set; }
+        void DoIdle();
+        void GetGlobalParameter(ApplicationGlobalConstants Parameter, ref object Value);
     }
 
     public interface Documents : IEnumerable
@@ -52,10 +55,82 @@ namespace SolidEdgeFramework_VALRETIA
         string Name { get; }
         string FullName { get; }
         string Path { get; }
-        object Application { get; }
+        Application Application { get; }
         DocumentTypeConstants Type { get; }
         void Save();
         void Close(object SaveChanges = null, object FileName = null, object RouteWorkbook = null);
+        object Variables { get; }
+        void SaveAs(string NewName, object ReadOnlyEnforce = null, object CreationLocale = null, object AssemblyDocumentPath = null,
+            object PartDocumentPath = null, object UpdateLinkInContainer = null, object UpdateAllLinksInContainer = null,
+            object DocumentPathAndLinks = null, object UseFileSaveAsDialog = null);
+    }
+
+    public enum ApplicationGlobalConstants { igSEClassesFile = 1 }
+
+    /// <summary>The variables (here: the dimensions) of a document.</summary>
+    public interface Variables
+    {
+        /// <summary>Criterion: a name with * and ? wildcards. VarType: VariableVarType, or 5 for dimensions with the PMI ones.</summary>
+        object Query(string pFindCriterium, object NamedBy = null, object VarType = null, bool CaseInsensitive = false);
+        object Translate(string VariableName);
+    }
+
+    public interface VariableList : IEnumerable
+    {
+        int Count { get; }
+        object Item(object Index);
+    }
+
+    public interface Windows : IEnumerable
+    {
+        object Item(object Index);
+    }
+
+    public interface Window
+    {
+        View View { get; }
+    }
+
+    public interface View
+    {
+        void Fit();
+    }
+
+    /// <summary>The attribute sets of an object (dimension, hole data, model).</summary>
+    public interface AttributeSets : IEnumerable
+    {
+        AttributeSet Add(string Name);
+        void Remove(string Name);
+    }
+
+    public interface AttributeSet : IEnumerable
+    {
+        string SetName { get; }
+        int Count { get; }
+        Attribute Add(string Name);
+    }
+
+    public interface Attribute
+    {
+        string Name { get; }
+        object Value { get; set; }
+    }
+
+    /// <summary>A document's property sets (SummaryInformation, Custom, ...).</summary>
+    public interface PropertySets
+    {
+        Properties Item(object Index);
+    }
+
+    public interface Properties : IEnumerable
+    {
+        Property Add(string Name, object Value);
+    }
+
+    public interface Property
+    {
+        string Name { get; }
+        object Value { get; set; }
     }
 
     public interface Environments : IEnumerable

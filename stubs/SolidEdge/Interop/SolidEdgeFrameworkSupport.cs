@@ -32,10 +32,37 @@ namespace SolidEdgeFrameworkSupport_VALRETIA
         string ShaftClassString { get; set; }
         bool UseStandardLimitAndFitTolerance { get; set; }
         DimStyle Style { get; }
+        /// <summary>The variable name, as Variables.Translate finds it.</summary>
+        string Name { get; }
+        string Formula { get; set; }
+        /// <summary>True: a driving dimension, false: a driven one.</summary>
+        bool Constraint { get; set; }
+        DimStatusConstants StatusOfDimension { get; }
+        /// <summary>A PMI dimension (of the synchronous model).</summary>
+        bool IsPMI { get; }
+        bool HidePMI { get; }
+        void SetComment(string Comment);
+    }
+
+    public interface Dimensions : System.Collections.IEnumerable
+    {
+        int Count { get; }
+        Dimension Item(object Index);
+    }
+
+    public enum DimStatusConstants
+    {
+        igDimNormal = 1, igDimInformation, igDimGeneratedLimits, igDimValidated, igDimProposed, igDimCorrupt,
+        igDimCrossPart, igDimDetached, igDimOrphaned
     }
 
     /// <summary>The dimension style a dimension is drawn with.</summary>
     public interface DimStyle
     {
+        bool PrimaryTrailingZeros { set; }
+        /// <summary>Linear display unit: 1 ft-in, 2 m, 3 mm, 4 cm, 5 in, 6 ft.</summary>
+        int LinearUnits { get; }
+        /// <summary>Angular display unit: 1 deg-min-sec, 2 radians, 3 degrees.</summary>
+        int AngularUnits { get; }
     }
 }

@@ -52,6 +52,19 @@ namespace SolidEdge.StandIn
             ActivateEnvironment(doc == null ? StandInEnvironments.ApplicationName : doc.EnvironmentName);
         }
 
+        /// <summary>The classes file (ISO 286 fit classes) shipped beside the stand-in; global parameter igSEClassesFile.</summary>
+        public string ClassesFile { get; set; } = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(typeof(StandInApplication).Assembly.Location), "ISO286Classes.txt");
+
+        public void GetGlobalParameter(ApplicationGlobalConstants Parameter, ref object Value)
+        {
+            if (Parameter == ApplicationGlobalConstants.igSEClassesFile) Value = ClassesFile;
+        }
+
+        /// <summary>Solid Edge runs its pending idle work; the stand-in has none.</summary>
+        public void DoIdle()
+        {
+        }
+
         public void Quit()
         {
             _documents.CloseAll();

@@ -27,7 +27,7 @@ namespace SolidEdge.StandIn
         public string FullName { get; private set; }
         public string Name => System.IO.Path.GetFileName(FullName);
         public string Path => System.IO.Path.GetDirectoryName(FullName);
-        public object Application => StandInApplication;
+        public Application Application => StandInApplication;
         public bool ReadOnly { get; set; }
         public bool Dirty { get; set; }
 
@@ -78,10 +78,14 @@ namespace SolidEdge.StandIn
         /// <summary>The document class for the root's Type.</summary>
         internal static StandInDocument Create(StandInApplication app, XDocument xml, string fullName)
         {
+            if ((string)xml.Root.Attribute("Type") == "Part") return new StandInPartDocument(app, xml, fullName);
             return new StandInDocument(app, xml, fullName);
         }
 
         public void Activate() => StandInApplication.StandInDocuments.Activate(this);
+
+        /// <summary>The document's variables: its dimensions, wherever they stand in the XML.</summary>
+        public object Variables => new StandInVariables(this);
 
         public void Save()
         {

@@ -8,7 +8,7 @@ using VALRETIA.SETool.Common;
 
 namespace VALRETIA.SETool.CamModeler
 {
-    class MyProgramOptions
+    class MyProgramOptions : ToolOptions
     {
         private MyProgramOptions()
         {
@@ -35,6 +35,16 @@ namespace VALRETIA.SETool.CamModeler
                 messageWriter.Show("Use default preferences.");
             }
             return;
+        }
+
+        /// <summary>The CAM Modeler tool's options: the global block from the global preferences, the private and
+        /// model blocks from the user's, each left at its defaults where the file does not hold it.</summary>
+        public MyProgramOptions(string globalPath, string toolName)
+            : base(globalPath, toolName)
+        {
+            _globalOptions = ReadOptions(GlobalPrefsFilename, new ToolGlobalOptions1());
+            _privateConfig = ReadOptions(PrivatePrefsFilename, new ToolPrivateOptions());
+            _modelConfig = ReadOptions(PrivatePrefsFilename, new ModelOptions());
         }
 
         internal ModelOptions ModelConfig

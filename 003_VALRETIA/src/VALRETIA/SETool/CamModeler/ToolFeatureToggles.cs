@@ -3,7 +3,6 @@ using System.ComponentModel;
 using VALRETIA.ToolsBase;
 using System.Windows.Forms.Design;
 using VALRETIA.SolidEdge;
-using SolidEdgeFramework;
 
 namespace VALRETIA.SETool.CamModeler
 {

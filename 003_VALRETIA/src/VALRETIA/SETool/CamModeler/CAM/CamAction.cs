@@ -3,7 +3,7 @@ using SolidEdgeFramework_VALRETIA;
 
 namespace VALRETIA.SETool.CamModeler.CAM
 {
-    internal class CamAction : ICamAction
+    internal abstract class CamAction : ICamAction
     {
         ILog _logger;
 
@@ -118,6 +118,12 @@ namespace VALRETIA.SETool.CamModeler.CAM
                 return _decimalsRound;
             }
         }
+
+        public abstract void UpdateValues(ModelOptions modOptions);
+        public abstract bool PrepareCamElement(SolidEdgeDocument seDoc);
+        public abstract bool SetCamInfos(SolidEdgeDocument seDoc);
+        public abstract bool ClearCamInfos(SolidEdgeDocument seDoc);
+        public abstract bool ChangeValue(SolidEdgeDocument seDoc, bool useCamValue, bool removeTolerances, bool forceDriving);
 
         protected virtual void UpdateCamAction(ToolOptionValues.ETypeOfCalculation CalcType, ModelOptions MOptions)
         {

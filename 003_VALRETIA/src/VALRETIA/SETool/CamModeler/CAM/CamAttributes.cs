@@ -1,5 +1,5 @@
 using VALRETIA.SolidEdge.Model;
-using ToolOptionValues = VALRETIA.SETool.Common.ToolOptionValues;
+using ToolOptionValues = VALRETIA.SETool.CamModeler.ToolOptionValues;
 
 namespace VALRETIA.SETool.CamModeler.CAM
 {

@@ -1,6 +1,6 @@
 using VALRETIA.SolidEdge.Model;
 using SolidEdgePart_VALRETIA;
-using ToolOptionValues = VALRETIA.SETool.Common.ToolOptionValues;
+using ToolOptionValues = VALRETIA.SETool.CamModeler.ToolOptionValues;
 
 namespace VALRETIA.SETool.CamModeler.CAM
 {

@@ -4,7 +4,7 @@ using VALRETIA.SolidEdge.Model;
 using log4net;
 using System.Reflection;
 using SolidEdgeAssembly_VALRETIA;
-using ToolOptionValues = VALRETIA.SETool.Common.ToolOptionValues;
+using ToolOptionValues = VALRETIA.SETool.CamModeler.ToolOptionValues;
 
 namespace VALRETIA.SETool.CamModeler.CAM
 {

@@ -1,7 +1,7 @@
 using System;
 using System.IO;
 using log4net;
-using ToolOptionValues = VALRETIA.SETool.Common.ToolOptionValues;
+using ToolOptionValues = VALRETIA.SETool.CamModeler.ToolOptionValues;
 using VALRETIA.SETool.Common;
 
 namespace VALRETIA.SETool.CamModeler.CAM

@@ -74,7 +74,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
         public override bool ChangeValue(SolidEdgeFramework_VALRETIA.SolidEdgeDocument partDoc, bool useCAMValue, bool removeTolerances, bool forceDriving)
         {
             bool success = false;
-            if (this.CalculationType == ToolOptionValues.ETypeOfCalculation.dcNone)
+            if (this.CalculationType == ToolOptionValues.ETypeOfCalculation.noCalc)
                 return true;
 
             if (useCAMValue && !HasNominalValue)

@@ -3,6 +3,7 @@ using VALRETIA.SETool.Common;
 using VALRETIA.SolidEdge.Basic;
 using VALRETIA.SolidEdge.Constants;
 using SolidEdgeFrameworkSupport_VALRETIA;
+using DimTypeConstants = VALRETIA.SolidEdge.Constants.DimTypeConstants;
 
 namespace VALRETIA.SETool.CamModeler.CAM
 {

@@ -76,7 +76,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
         public override bool ChangeValue(SolidEdgeDocument seDoc, bool useCamValue, bool removeTolerances, bool forceDriving)
         {
             bool success = false;
-            if (this.CalculationType == ToolOptionValues.ETypeOfCalculation.dcNone)
+            if (this.CalculationType == ToolOptionValues.ETypeOfCalculation.noCalc)
                 return true;
 
             if (useCamValue && !HasNominalValue)

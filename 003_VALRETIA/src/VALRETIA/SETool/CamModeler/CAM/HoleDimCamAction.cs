@@ -64,7 +64,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
         {
             bool result = false;
 
-            if (CalculationType == ToolOptionValues.ETypeOfCalculation.ETypeOfCalculation_None)
+            if (CalculationType == ToolOptionValues.ETypeOfCalculation.noCalc)
                 return true;
 
             if (useCAMValue && !HasNominalValue)

@@ -118,7 +118,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
         private ITolerance FindDiameterTolerance(Dictionary<string, ITolerance> tolerancesIn, ITolerance newTolerance)
         {
             ITolerance corresHoleTol = null;
-            List<ITolerance> tols = ToleranceQuery.GetByElementName(tolerancesIn, newTolerance.ElementSystemName);
+            List<ITolerance> tols = ToleranceQuery.GetByElementName(tolerancesIn, newTolerance.ElementSystemName).ToList();
             foreach (ITolerance tol in tols)
             {
                 if (tol.ElementType == CamWorker.EToleranceType.HoleDim && (tol.CamAction.IsCamUsable == true))
@@ -133,7 +133,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
         private ITolerance FindDepthTolerance(Dictionary<string, ITolerance> tolerancesIn, ITolerance newTolerance)
         {
             ITolerance corresHoleTol = null;
-            List<ITolerance> tols = ToleranceQuery.GetByElementName(tolerancesIn, newTolerance.ElementSystemName);
+            List<ITolerance> tols = ToleranceQuery.GetByElementName(tolerancesIn, newTolerance.ElementSystemName).ToList();
             foreach (ITolerance tol in tols)
             {
                 if (tol.SystemName == newTolerance.SystemName.Replace(":", "_") && (tol.CamAction.IsCamUsable == true))
@@ -290,8 +290,6 @@ namespace VALRETIA.SETool.CamModeler.CAM
 
                 if (seHoleData.HoleDiameterToleranceType == HoleToleranceTypeConstants.igHoleClassTolerance)
                 {
-                    string upperValue = seHoleData.HoleDiameterToleranceHoleClassUpper;
-                    string lowerValue = seHoleData.HoleDiameterToleranceHoleClassLower;
 
                     holeTolInfo = new HoleTolerance(seHoleData, holeName, holeSystemName, ttype, modelOptions.HoleToleranceNames[(int)ttype], isPattern, seHoleData.HoleDiameter,
                                                   seHoleData.HoleDiameterToleranceHoleClassName, seHoleData.HoleDiameterToleranceHoleClassUpper,

@@ -32,7 +32,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
 
         public static int GetMaxOrderNumber(Dictionary<string, ITolerance> tolerances)
         {
-            return tolerances.Values.Where(ti => ti.CamAction.IsCamUsable).Max(ti => ti.CamAction.OrderNumber);
+            return tolerances.Values.Where(ti => ti.CamAction.IsCamUsable).Select(ti => ti.CamAction.OrderNumber).DefaultIfEmpty(0).Max();
         }
 
         public static IEnumerable<ITolerance> GetByElementName(Dictionary<string, ITolerance> tolerances, string elementName)

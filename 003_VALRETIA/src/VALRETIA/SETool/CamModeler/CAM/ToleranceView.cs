@@ -145,7 +145,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
                         useThis = dimTol.HasTolerance || dimTol.HasClass;
                         break;
                     case ToolOptionValues.EDimSelectOption.UserDefined:
-                        useThis = dimTol.CamAction.CalculationType != ToolOptionValues.ETypeOfCalculation.ETypeOfCalculation_None;
+                        useThis = dimTol.CamAction.CalculationType != ToolOptionValues.ETypeOfCalculation.noCalc;
                         break;
                     default:
                         break;
