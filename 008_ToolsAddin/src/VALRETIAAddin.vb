@@ -542,7 +542,7 @@ Public Class VALRETIAAddin
 
             ' Set Name of Addin
             If (t.Assembly.IsDefined(GetType(AssemblyTitleAttribute), True)) Then
-                ti = CType(Attribute.GetCustomAttribute(t.Assembly, GetType(AssemblyTitleAttribute)), AssemblyTitleAttribute)
+                ti = CType(System.Attribute.GetCustomAttribute(t.Assembly, GetType(AssemblyTitleAttribute)), AssemblyTitleAttribute)
                 rkHKCR.SetValue("409", ti.Title) ' English
                 rkHKCR.SetValue("407", ti.Title) ' German
 
@@ -550,7 +550,7 @@ Public Class VALRETIAAddin
 
             ' Set Description of Addin
             If (t.Assembly.IsDefined(GetType(AssemblyDescriptionAttribute), True)) Then
-                di = CType(Attribute.GetCustomAttribute(t.Assembly, GetType(AssemblyDescriptionAttribute)), AssemblyDescriptionAttribute)
+                di = CType(System.Attribute.GetCustomAttribute(t.Assembly, GetType(AssemblyDescriptionAttribute)), AssemblyDescriptionAttribute)
                 rkSummary = rkHKCR.CreateSubKey("Summary")
                 ' Set Default
                 rkSummary.SetValue("", "description of this Solid Edge AddIn")
