@@ -22,5 +22,7 @@ namespace SolidEdgeAssembly_VALRETIA
             [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.Interface)]
             get;
         }
+
+        object DimensionStyles { get; }
     }
 }

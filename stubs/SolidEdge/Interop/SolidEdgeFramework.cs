@@ -31,6 +31,7 @@ namespace SolidEdgeFramework_VALRETIA
         bool Visible { get; set; }
         object ApplicationEvents { get; }
         object ActiveDocument { get; }
+        DocumentTypeConstants ActiveDocumentType { get; }
         Documents Documents { get; }
         Environments Environments { get; }
         string ActiveEnvironment { get; }

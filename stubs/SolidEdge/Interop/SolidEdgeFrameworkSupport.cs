@@ -32,10 +32,74 @@ namespace SolidEdgeFrameworkSupport_VALRETIA
         string ShaftClassString { get; set; }
         bool UseStandardLimitAndFitTolerance { get; set; }
         DimStyle Style { get; }
+        /// <summary>The document the dimension is in.</summary>
+        object Document { get; }
+        bool TerminatorPosition { get; set; }
+        DimBreakPositionConstants BreakPosition { get; set; }
+        /// <summary>In database units (metres).</summary>
+        double BreakDistance { get; set; }
+        bool DisplayHalf { get; }
+        string PrefixString { get; set; }
+        string SuffixString { get; set; }
+        string SuperfixString { get; set; }
+        string SubfixString { get; set; }
+        string SubfixString2 { get; set; }
+        string OverrideString { get; set; }
+        bool Inspection { get; set; }
+        void BringToFront();
+        DisplayData GetDisplayData();
     }
 
     /// <summary>The dimension style a dimension is drawn with.</summary>
     public interface DimStyle
     {
+        string Name { get; }
+        DimTermDisplayTypeConstants TerminatorDisplay { get; set; }
+        DimProjDisplayTypeConstants ProjectionLineDisplay { get; set; }
+        DimProjDisplayTypeConstants ProjectionLineDisplayForIntersectionPoint { get; set; }
+        DimTermTypeConstants OriginTerminatorType { get; set; }
+        DimTermTypeConstants TerminatorType { get; set; }
+        DimTextOrientationConstants TextOrientation { get; set; }
+        bool LineConnect { get; set; }
+        bool TextAutoFillBackground { get; set; }
+        bool AutoSuppressDiameter { get; set; }
+        bool SuppressSymmetricDiameterSymbol { get; set; }
+        /// <summary>Text height in database units (metres).</summary>
+        double Height { get; }
+        DimSymbolPositionConstants SymbolPosition { get; set; }
+        DimNTSTypeConstants NTSSymbol { get; set; }
+    }
+
+    public enum DimTermDisplayTypeConstants { igDimTermDisplayDefault, igDimTermDisplayInside, igDimTermDisplayOutside }
+
+    public enum DimProjDisplayTypeConstants { igDimProjDisplayDefault, igDimProjDisplayHide, igDimProjDisplayNormal, igDimProjDisplayShow }
+
+    public enum DimTermTypeConstants { igTriangleFilled, igStroke }
+
+    public enum DimBreakPositionConstants { igDimBreakTextCenter, igDimBreakTextLeft, igDimBreakTextRight }
+
+    public enum DimTextOrientationConstants { igDimTextOrientationHorizontal, igDimTextOrientationBentHorizontal }
+
+    public enum DimNTSTypeConstants { igNormalText }
+
+    public enum DimSymbolPositionConstants { igDimSymbolPositionEitherSideOfNumericValue }
+
+    /// <summary>A dimension style of a document (its styles table).</summary>
+    public interface DimensionStyle
+    {
+        string Name { get; }
+        DimTermTypeConstants TerminatorType { get; }
+    }
+
+    public interface DimensionStyles : System.Collections.IEnumerable
+    {
+    }
+
+    /// <summary>What a dimension draws: its terminators.</summary>
+    public interface DisplayData
+    {
+        int GetTerminatorCount();
+        void GetTerminatorAtIndex(int Index, out DimTermTypeConstants Type, out bool IsBroken, out double x, out double y, out double z,
+            out double OriginX, out double OriginY, out double OriginZ, out double ViewX, out double ViewY, object Reserved1, object Reserved2);
     }
 }

@@ -34,6 +34,7 @@ namespace SolidEdge.StandIn
         public Documents Documents => _documents;
         public StandInDocuments StandInDocuments => _documents;
         public object ActiveDocument => _documents.Active;
+        public DocumentTypeConstants ActiveDocumentType => _documents.Active?.Type ?? DocumentTypeConstants.igUnknownDocument;
 
         public Environments Environments => _environments;
         public string ActiveEnvironment => _activeEnvironment;

@@ -11,7 +11,7 @@ using SolidEdgeFrameworkSupport_VALRETIA;
 
 namespace SolidEdge.StandIn
 {
-    public class StandInDimension : Dimension
+    public partial class StandInDimension : Dimension
     {
         public StandInDimension(StandInDocument document, XElement node)
         {
@@ -102,7 +102,7 @@ namespace SolidEdge.StandIn
         }
     }
 
-    public class StandInDimStyle : DimStyle
+    public partial class StandInDimStyle : DimStyle
     {
         public StandInDimStyle(StandInDimension dimension, XElement node)
         {

@@ -78,6 +78,7 @@ namespace SolidEdge.StandIn
         /// <summary>The document class for the root's Type.</summary>
         internal static StandInDocument Create(StandInApplication app, XDocument xml, string fullName)
         {
+            if ((string)xml.Root.Attribute("Type") == "Draft") return new StandInDraftDocument(app, xml, fullName);
             return new StandInDocument(app, xml, fullName);
         }
 
