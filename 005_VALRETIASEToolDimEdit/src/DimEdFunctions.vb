@@ -732,10 +732,10 @@ Public Module DimEdFunctions
                     'Selected Dimension
                     .SuffixString = "(4x)"
 
-                ' Uses the suffix built by GenerateCountStrings, which is empty when DoSum is off.
+                ' Like PostX2 and PostX4, with the count GenerateCountStrings last set.
                 Case EDimFunctions.PostXn
                     'Selected Dimension
-                    .SuffixString = Suffix
+                    .SuffixString = "(" & CurrentRepeatCount & "x)"
 
                 Case EDimFunctions.MinDim
                     'Selected Dimension
@@ -1285,10 +1285,10 @@ Public Module DimEdFunctions
             UsTol1 = ""
         Else
             Try
-                ' The implicit string-to-Double conversion follows the current culture. If that
-                ' fails, an invariant-culture parse is tried, so "0.05" is accepted under a
+                ' An invariant-culture parse comes first, then the implicit conversion in the
+                ' current culture and the fallback below, so "0.05" is accepted under a
                 ' comma-decimal culture too.
-                Deviation1 = SelectedDim.PrimaryUpperTolerance
+                If Not Double.TryParse(SelectedDim.PrimaryUpperTolerance, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Deviation1) Then Deviation1 = SelectedDim.PrimaryUpperTolerance
             Catch ex As Exception
                 Try
                     Deviation1 = Double.Parse(SelectedDim.PrimaryUpperTolerance, System.Globalization.CultureInfo.InvariantCulture)
@@ -1317,7 +1317,7 @@ Public Module DimEdFunctions
             UsTol2 = ""
         Else
             Try
-                Deviation2 = SelectedDim.PrimaryLowerTolerance
+                If Not Double.TryParse(SelectedDim.PrimaryLowerTolerance, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Deviation2) Then Deviation2 = SelectedDim.PrimaryLowerTolerance
             Catch ex As Exception
                 Try
                     Deviation2 = Double.Parse(SelectedDim.PrimaryLowerTolerance, System.Globalization.CultureInfo.InvariantCulture)
