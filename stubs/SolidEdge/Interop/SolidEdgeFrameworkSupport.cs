@@ -42,6 +42,22 @@ namespace SolidEdgeFrameworkSupport_VALRETIA
         bool IsPMI { get; }
         bool HidePMI { get; }
         void SetComment(string Comment);
+        /// <summary>The document the dimension is in.</summary>
+        object Document { get; }
+        bool TerminatorPosition { get; set; }
+        DimBreakPositionConstants BreakPosition { get; set; }
+        /// <summary>In database units (metres).</summary>
+        double BreakDistance { get; set; }
+        bool DisplayHalf { get; }
+        string PrefixString { get; set; }
+        string SuffixString { get; set; }
+        string SuperfixString { get; set; }
+        string SubfixString { get; set; }
+        string SubfixString2 { get; set; }
+        string OverrideString { get; set; }
+        bool Inspection { get; set; }
+        void BringToFront();
+        DisplayData GetDisplayData();
     }
 
     public interface Dimensions : System.Collections.IEnumerable
@@ -64,5 +80,53 @@ namespace SolidEdgeFrameworkSupport_VALRETIA
         int LinearUnits { get; }
         /// <summary>Angular display unit: 1 deg-min-sec, 2 radians, 3 degrees.</summary>
         int AngularUnits { get; }
+        string Name { get; }
+        DimTermDisplayTypeConstants TerminatorDisplay { get; set; }
+        DimProjDisplayTypeConstants ProjectionLineDisplay { get; set; }
+        DimProjDisplayTypeConstants ProjectionLineDisplayForIntersectionPoint { get; set; }
+        DimTermTypeConstants OriginTerminatorType { get; set; }
+        DimTermTypeConstants TerminatorType { get; set; }
+        DimTextOrientationConstants TextOrientation { get; set; }
+        bool LineConnect { get; set; }
+        bool TextAutoFillBackground { get; set; }
+        bool AutoSuppressDiameter { get; set; }
+        bool SuppressSymmetricDiameterSymbol { get; set; }
+        /// <summary>Text height in database units (metres).</summary>
+        double Height { get; }
+        DimSymbolPositionConstants SymbolPosition { get; set; }
+        DimNTSTypeConstants NTSSymbol { get; set; }
+    }
+
+    public enum DimTermDisplayTypeConstants { igDimTermDisplayDefault, igDimTermDisplayInside, igDimTermDisplayOutside }
+
+    public enum DimProjDisplayTypeConstants { igDimProjDisplayDefault, igDimProjDisplayHide, igDimProjDisplayNormal, igDimProjDisplayShow }
+
+    public enum DimTermTypeConstants { igTriangleFilled, igStroke }
+
+    public enum DimBreakPositionConstants { igDimBreakTextCenter, igDimBreakTextLeft, igDimBreakTextRight }
+
+    public enum DimTextOrientationConstants { igDimTextOrientationHorizontal, igDimTextOrientationBentHorizontal }
+
+    public enum DimNTSTypeConstants { igNormalText }
+
+    public enum DimSymbolPositionConstants { igDimSymbolPositionEitherSideOfNumericValue }
+
+    /// <summary>A dimension style of a document (its styles table).</summary>
+    public interface DimensionStyle
+    {
+        string Name { get; }
+        DimTermTypeConstants TerminatorType { get; }
+    }
+
+    public interface DimensionStyles : System.Collections.IEnumerable
+    {
+    }
+
+    /// <summary>What a dimension draws: its terminators.</summary>
+    public interface DisplayData
+    {
+        int GetTerminatorCount();
+        void GetTerminatorAtIndex(int Index, out DimTermTypeConstants Type, out bool IsBroken, out double x, out double y, out double z,
+            out double OriginX, out double OriginY, out double OriginZ, out double ViewX, out double ViewY, object Reserved1, object Reserved2);
     }
 }

@@ -26,6 +26,8 @@ namespace SolidEdgePart_VALRETIA
         Windows Windows { get; }
         /// <summary>The document's PropertySets.</summary>
         object Properties { get; }
+        /// <summary>A SolidEdgeFrameworkSupport_VALRETIA.DimensionStyles.</summary>
+        object DimensionStyles { get; }
         void Activate();
         void SaveCopyAs(string NewName);
         void Close(object SaveChanges = null, object FileName = null, object RouteWorkbook = null);
@@ -193,5 +195,11 @@ namespace SolidEdgePart_VALRETIA
         double ThreadTaperDepthToleranceHoleClassLower { get; }
         double ThreadTaperDepthUnitToleranceUpper { get; }
         double ThreadTaperDepthUnitToleranceLower { get; }
+    }
+
+    public interface SheetMetalDocument
+    {
+        /// <summary>A SolidEdgeFrameworkSupport_VALRETIA.DimensionStyles.</summary>
+        object DimensionStyles { get; }
     }
 }

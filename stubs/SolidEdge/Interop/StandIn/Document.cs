@@ -79,6 +79,7 @@ namespace SolidEdge.StandIn
         internal static StandInDocument Create(StandInApplication app, XDocument xml, string fullName)
         {
             if ((string)xml.Root.Attribute("Type") == "Part") return new StandInPartDocument(app, xml, fullName);
+            if ((string)xml.Root.Attribute("Type") == "Draft") return new StandInDraftDocument(app, xml, fullName);
             return new StandInDocument(app, xml, fullName);
         }
 

@@ -24,6 +24,7 @@ namespace SolidEdge.StandIn
         public RefPlanes RefPlanes => new StandInRefPlanes(Root.Elements("RefPlane").Select(p => new StandInRefPlane(this, p)));
         public ProfileSets ProfileSets => new StandInProfileSets(Root.Elements("ProfileSet").Select(p => new StandInProfileSet(this, p)));
         public Windows Windows => _windows;
+        public object DimensionStyles => new StandInDimensionStyles(this);
         public object Properties => new StandInPropertySets(this);
 
         public DesignEdgebarFeatures DesignEdgebarFeatures =>
