@@ -1495,7 +1495,7 @@ namespace VALRETIA.SETool.CamModeler
         private void ProgressNextHandler()
         {
             this.toolStripProgressBar.Value += 1;
-            Application.DoEvents();
+            System.Windows.Forms.Application.DoEvents();
         }
         /*************************************************************************/
         /// <summary>

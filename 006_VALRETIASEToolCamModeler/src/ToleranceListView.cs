@@ -143,7 +143,7 @@ namespace VALRETIA.SETool.CamModeler
             CAM.ToleranceView currentTolView = tolViews[ListItem.Tag.ToString()];
 
             //user defined
-            if( !IsCAMModel && selectOption != ToolOptionValues.EDimSelectOption.Automatic )
+            if( !IsCAMModel )
             {
                 if( currentTolView.IsSelected )
                 {

@@ -26,7 +26,7 @@ namespace VALRETIA.SETool.CamModeler
         private bool _IsInitialized = false;
         private bool _CommandsUnlocked = false;
         private static SolidEdgeFramework_VALRETIA.Application _SEApplication = null;
-        private static VALRETIA.SETool.AddIn.SolidEdgeAddin _SolidAddin = null;
+        private static VALRETIA.AddIn.SolidEdgeAddin _SolidAddin = null;
         private static int _SolidEdgeVersion;
         private static int _SolidEdgeMPack;
         private static ToolCommands _ToolCommands = null;
@@ -65,7 +65,7 @@ namespace VALRETIA.SETool.CamModeler
             }
         }
 
-        internal static VALRETIA.SETool.AddIn.SolidEdgeAddin ToolAddin
+        internal static VALRETIA.AddIn.SolidEdgeAddin ToolAddin
         {
             get
             {
@@ -364,7 +364,7 @@ namespace VALRETIA.SETool.CamModeler
 #endregion
 
         #region Funktionen
-        private void GetAppVersion(VALRETIA.SETool.AddIn.SolidEdgeAddin SEAddin)
+        private void GetAppVersion(VALRETIA.AddIn.SolidEdgeAddin SEAddin)
         {
 #if DEBUG
             TraceClavier tracer = new TraceClavier(_Logger);

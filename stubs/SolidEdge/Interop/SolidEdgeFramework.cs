@@ -39,6 +39,61 @@ namespace SolidEdgeFramework_VALRETIA
         bool DisplayAlerts { get; set; }
         void DoIdle();
         void GetGlobalParameter(ApplicationGlobalConstants Parameter, ref object Value);
+        /// <summary>A command of an add-in, run as Solid Edge runs its own: Start, then Done ends it.</summary>
+        Command CreateCommand(CmdType CmdFlags);
+        /// <summary>The text of the status bar.</summary>
+        string StatusBar { get; set; }
+        /// <summary>The Teamcenter connection (a SolidEdgeTCE).</summary>
+        object SolidEdgeTCE { get; }
+        /// <summary>The handle of Solid Edge's main window.</summary>
+        int HWnd { get; }
+    }
+
+    /// <summary>The kind of an add-in command: igCmdDlgBar for a command with its own dialogs.</summary>
+    public enum CmdType { igCmd = 0, igCmdDlgBar = 1 }
+
+    /// <summary>A running command: Start raises BeforeCommandRun, setting Done ends it (Terminate, then AfterCommandRun).</summary>
+    public interface DISECommand
+    {
+        void Start();
+        bool Done { get; set; }
+    }
+
+    public delegate void ISECommandEvents_TerminateEventHandler();
+
+    public interface ISECommandEvents_Event
+    {
+        event ISECommandEvents_TerminateEventHandler Terminate;
+    }
+
+    public interface Command : DISECommand, ISECommandEvents_Event
+    {
+    }
+
+    /// <summary>Objects drawn highlighted in the document's windows.</summary>
+    public interface HighlightSets
+    {
+        int Count { get; }
+        HighlightSet Add();
+        HighlightSet Item(object Index);
+    }
+
+    public interface HighlightSet
+    {
+        int Count { get; }
+        /// <summary>The colour as a Windows COLORREF (0x00BBGGRR).</summary>
+        int Color { get; set; }
+        void AddItem(object Item);
+        void RemoveAll();
+        void Draw();
+        void Delete();
+    }
+
+    /// <summary>The connection of Solid Edge to Teamcenter.</summary>
+    public interface SolidEdgeTCE
+    {
+        void GetTeamCenterMode(out bool bTeamCenterMode);
+        void GetPDMCachePath(out string CachePath);
     }
 
     public interface Documents : IEnumerable
@@ -61,12 +116,17 @@ namespace SolidEdgeFramework_VALRETIA
         void Save();
         void Close(object SaveChanges = null, object FileName = null, object RouteWorkbook = null);
         object Variables { get; }
+        HighlightSets HighlightSets { get; }
         void SaveAs(string NewName, object ReadOnlyEnforce = null, object CreationLocale = null, object AssemblyDocumentPath = null,
             object PartDocumentPath = null, object UpdateLinkInContainer = null, object UpdateAllLinksInContainer = null,
             object DocumentPathAndLinks = null, object UseFileSaveAsDialog = null);
     }
 
-    public enum ApplicationGlobalConstants { igSEClassesFile = 1 }
+    public enum ApplicationGlobalConstants
+    {
+        igSEClassesFile = 1, seApplicationGlobalHighlightSetColor1, seApplicationGlobalDrivingColor, seApplicationGlobalDrivenColor,
+        seApplicationGlobalPMIColor
+    }
 
     /// <summary>The variables (here: the dimensions) of a document.</summary>
     public interface Variables

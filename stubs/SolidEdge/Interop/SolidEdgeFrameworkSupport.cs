@@ -40,7 +40,7 @@ namespace SolidEdgeFrameworkSupport_VALRETIA
         DimStatusConstants StatusOfDimension { get; }
         /// <summary>A PMI dimension (of the synchronous model).</summary>
         bool IsPMI { get; }
-        bool HidePMI { get; }
+        bool HidePMI { get; set; }
         void SetComment(string Comment);
         /// <summary>The document the dimension is in.</summary>
         object Document { get; }
@@ -69,7 +69,8 @@ namespace SolidEdgeFrameworkSupport_VALRETIA
     public enum DimStatusConstants
     {
         igDimNormal = 1, igDimInformation, igDimGeneratedLimits, igDimValidated, igDimProposed, igDimCorrupt,
-        igDimCrossPart, igDimDetached, igDimOrphaned
+        igDimCrossPart, igDimDetached, igDimOrphaned,
+        igDimDriving, igDimDriven, igPMIDriven, igDimDrivenByAssemblyRel, igDimDrivenByAssemblyConnect, igDimDrivenByTemplate
     }
 
     /// <summary>The dimension style a dimension is drawn with.</summary>

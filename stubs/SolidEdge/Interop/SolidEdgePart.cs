@@ -17,6 +17,8 @@ namespace SolidEdgePart_VALRETIA
     public interface PartDocument
     {
         string FullName { get; }
+        /// <summary>The folder of the document's file.</summary>
+        string Path { get; }
         Application Application { get; }
         ModelingModeConstants ModelingMode { get; }
         DesignEdgebarFeatures DesignEdgebarFeatures { get; }

@@ -24,7 +24,9 @@ namespace SolidEdge.StandIn
             foreach (string doc in args.Where(a => !a.EndsWith(".dll", StringComparison.OrdinalIgnoreCase)))
                 app.Documents.Open(Path.GetFullPath(doc));
 
-            System.Windows.Forms.Application.Run(new MainWindow(host));
+            var window = new MainWindow(host);
+            app.HWnd = unchecked((int)window.Handle.ToInt64());
+            System.Windows.Forms.Application.Run(window);
             host.Disconnect();
             app.Quit();
             return 0;

@@ -61,7 +61,34 @@ namespace SolidEdge.StandIn
         public void GetGlobalParameter(ApplicationGlobalConstants Parameter, ref object Value)
         {
             if (Parameter == ApplicationGlobalConstants.igSEClassesFile) Value = ClassesFile;
+            if (Colors.TryGetValue(Parameter, out int color)) Value = color;
         }
+
+        /// <summary>The colour settings (global parameters) as Windows COLORREFs 0x00BBGGRR; -1 (0xFFFFFFFF): none set.</summary>
+        public System.Collections.Generic.Dictionary<ApplicationGlobalConstants, int> Colors { get; } =
+            new System.Collections.Generic.Dictionary<ApplicationGlobalConstants, int>
+            {
+                [ApplicationGlobalConstants.seApplicationGlobalHighlightSetColor1] = 0x0000FF,
+                [ApplicationGlobalConstants.seApplicationGlobalDrivingColor] = 0x000000,
+                [ApplicationGlobalConstants.seApplicationGlobalDrivenColor] = 0xC00000,
+                [ApplicationGlobalConstants.seApplicationGlobalPMIColor] = -1,
+            };
+
+        public string StatusBar { get; set; } = "";
+
+        /// <summary>The running command (one at a time), null when none runs.</summary>
+        public StandInCommand RunningCommand { get; internal set; }
+        private int _lastCommandId = 40000;
+
+        /// <summary>A new add-in command; its Start ends the command that runs.</summary>
+        public Command CreateCommand(CmdType CmdFlags) => new StandInCommand(this, ++_lastCommandId);
+
+        /// <summary>The Teamcenter connection; its CacheFolder (initially the SOLIDEDGE_STANDIN_TEAMCENTER environment variable) logs it on.</summary>
+        public StandInTeamcenter Teamcenter { get; } = new StandInTeamcenter(System.Environment.GetEnvironmentVariable("SOLIDEDGE_STANDIN_TEAMCENTER"));
+        public object SolidEdgeTCE => Teamcenter;
+
+        /// <summary>The handle of the stand-in's main window (set by the stand-in program), 0 without one.</summary>
+        public int HWnd { get; set; }
 
         /// <summary>Solid Edge runs its pending idle work; the stand-in has none.</summary>
         public void DoIdle()

@@ -29,7 +29,11 @@ namespace SolidEdge.StandIn
 
         public bool IsPMI => (bool?)Node.Attribute("PMI") ?? false;
 
-        public bool HidePMI => (bool?)Node.Attribute("HidePMI") ?? false;
+        public bool HidePMI
+        {
+            get => (bool?)Node.Attribute("HidePMI") ?? false;
+            set => Set("HidePMI", value ? "true" : "false");
+        }
 
         public void SetComment(string Comment) => Set("Comment", Comment);
 

@@ -88,6 +88,9 @@ namespace SolidEdge.StandIn
         /// <summary>The document's variables: its dimensions, wherever they stand in the XML.</summary>
         public object Variables => new StandInVariables(this);
 
+        /// <summary>The document's highlight sets, kept in memory while it is open.</summary>
+        public HighlightSets HighlightSets { get; } = new StandInHighlightSets();
+
         public void Save()
         {
             StandInApplication.Events.RaiseBeforeDocumentSave(this);

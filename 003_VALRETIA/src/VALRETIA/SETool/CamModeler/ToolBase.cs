@@ -22,7 +22,7 @@ namespace VALRETIA.SETool.CamModeler
 
         public enum ECommandId
         {
-            CamMod
+            IdCam
         };
 
         public const int FORM_DEF_X = 10;

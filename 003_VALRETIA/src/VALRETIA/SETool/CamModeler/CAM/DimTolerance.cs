@@ -118,7 +118,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
 					break;
 				case DimTypeConstants.igDiameterDim:
 				case DimTypeConstants.igFixedDiameterDim:
-					type = CamWorker.EToleranceType.RadialDim;
+					type = CamWorker.EToleranceType.DiamDim;
 					break;
 				case DimTypeConstants.igRadialDim:
 					type = CamWorker.EToleranceType.RadialDim;

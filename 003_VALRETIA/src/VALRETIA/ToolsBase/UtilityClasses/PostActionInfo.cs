@@ -1,0 +1,36 @@
+namespace VALRETIA.ToolsBase.UtilityClasses
+{
+    /// <summary>
+    /// Work a tool does after its Solid Edge command has ended (in the application's AfterCommandRun event), as
+    /// saving and opening documents cannot be done while the command runs. BeforeCommandRun remembers the command
+    /// that starts; when that command has ended, IsPostActionsNeeded says so; DoPostAction says the work is wanted.
+    /// </summary>
+    public class PostActionInfo
+    {
+        /// <summary>The id of the command that started last, 0 when none.</summary>
+        public int CommandID { get; private set; }
+
+        public bool DoPostAction { get; set; }
+
+        public virtual void ClearActions()
+        {
+            CommandID = 0;
+        }
+
+        public void BeforeCommandRun(int commandId)
+        {
+            CommandID = commandId;
+        }
+
+        /// <summary>True when the command that ended is the one whose start was seen.</summary>
+        public virtual bool IsPostActionsNeeded(int lastCommandId)
+        {
+            return CommandID != 0 && lastCommandId == CommandID;
+        }
+
+        public override string ToString()
+        {
+            return $"Post actions of command {CommandID} (do: {DoPostAction})";
+        }
+    }
+}

@@ -1,0 +1,47 @@
+// Stand-in for a Solid Edge command that an add-in creates (Application.CreateCommand; the host is not rebuilt):
+// Start makes it the running command (ending the one that ran) and raises BeforeCommandRun; setting Done ends it:
+// its Terminate event, then AfterCommandRun, both with its command id.
+using SolidEdgeFramework_VALRETIA;
+
+namespace SolidEdge.StandIn
+{
+    public class StandInCommand : Command
+    {
+        private readonly StandInApplication _app;
+        private bool _done;
+
+        internal StandInCommand(StandInApplication app, int commandId)
+        {
+            _app = app;
+            CommandID = commandId;
+        }
+
+        public int CommandID { get; }
+        public bool Running { get; private set; }
+
+        public event ISECommandEvents_TerminateEventHandler Terminate;
+
+        public void Start()
+        {
+            if (_app.RunningCommand != null) _app.RunningCommand.Done = true;
+            _app.RunningCommand = this;
+            Running = true;
+            _app.Events.RaiseBeforeCommandRun(CommandID);
+        }
+
+        public bool Done
+        {
+            get => _done;
+            set
+            {
+                if (!value || _done) return;
+                _done = true;
+                if (!Running) return;
+                Running = false;
+                if (_app.RunningCommand == this) _app.RunningCommand = null;
+                Terminate?.Invoke();
+                _app.Events.RaiseAfterCommandRun(CommandID);
+            }
+        }
+    }
+}
