@@ -663,6 +663,7 @@ namespace VALRETIA.SETool.CamModeler
             this.qCompositeItemInputBoxComment.InputBox.Name = "";
             this.qCompositeItemInputBoxComment.InputBox.Size = new System.Drawing.Size(100, 21);
             this.qCompositeItemInputBoxComment.InputBox.TabIndex = 11;
+            this.qCompositeItemInputBoxComment.InputBox.Leave += new System.EventHandler(this.QCompositeItemInputBox1_InputBox_Leave);
             // 
             // qRibbonPanelSave
             // 

@@ -303,6 +303,7 @@ namespace VALRETIA.SETool.CamModeler
             {
                 _TCConnection = SE_Teamcenter.GetTCState(_SEApplication);
             }
+            _ToolOptions.ModelConfig.TeamcenterOn = false;
             if ((_TCModeOffline == true) || (_TCConnection >= SE_Teamcenter.ETCMode.Loggedon))
             {
                 _ToolOptions.ModelConfig.TeamcenterOn = true;

@@ -133,6 +133,7 @@ namespace VALRETIA.Tests
             Assert.Equal("Pattern_1", tolerances["SP"].ElementSystemName);
             Assert.Equal(CamWorker.EToleranceType.LinDim, tolerances["SX"].ElementType);
 
+            worker.EnableAllPossibleTolerances(worker.GenerateToleranceViews());
             Assert.True(worker.SetCamValues());
             var data = doc.Root.Descendants("HoleData").ToList();
             Assert.Equal(0.00805, Parts.Value(data[0], "HoleDiameter"), 9);

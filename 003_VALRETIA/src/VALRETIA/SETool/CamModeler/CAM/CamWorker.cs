@@ -73,7 +73,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
         private bool _removeFormulas;
         private bool _forcePMIDriving;
         private DateTime _camModelGenerateUTCDate;
-        internal ECalcSummaryMethod CalculateSummaryMethod { get; set; }
+        internal ECalcSummaryMethod CalculateSummaryMethod { get => CamFileOptions.CalculationSummary; set => CamFileOptions.CalculationSummary = value; }
         public int UsableTolerancesCount { get; private set; }
         public bool ToleranceErrorsFound { get; private set; }
         public bool IsCAMModel { get; private set; }
@@ -423,7 +423,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
             bool result = true;
             foreach (var dim in ToleranceQuery.GetByOrderNumber(_allToleranceInfos, orderNumber))
             {
-                if ((useCamValue && dim.CamAction.IsCamUsable) ||
+                if ((useCamValue && dim.CamAction.IsCamUsable && dim.CamAction.Enabled) ||
                     (!useCamValue && !dim.CamAction.HasNominalValue))
                 {
                     if (!dim.CamAction.ChangeValue(seDoc, useCamValue, removeTolerances, forcePMIDriving))
