@@ -21,7 +21,7 @@ namespace VALRETIA.ToolsBase
         /// <summary>A dialog of the command: its place and, once created, its form.</summary>
         public class DialogInformation : IDialog.DialogDisplayInformation
         {
-            public Form Form { get; internal set; }
+            internal Form Form { get; set; }
         }
 
         private SolidEdgeFramework_VALRETIA.Command _seCommand;
@@ -46,7 +46,7 @@ namespace VALRETIA.ToolsBase
         public BehaviorHandler BehaviorHnd { get; private set; }
         public List<DialogInformation> Dialogs { get; } = new List<DialogInformation>();
         /// <summary>The command has ended (or is ending).</summary>
-        public bool Terminated { get; private set; }
+        internal bool Terminated { get; private set; }
 
         /// <summary>Starts the Solid Edge command and the behaviour's first step.</summary>
         internal void Start()

@@ -20,7 +20,7 @@ namespace VALRETIA.ToolsBase
         /// <summary>GetActivation tests whether a command can run; else every command is enabled.</summary>
         public bool TestActivation { get; set; }
         /// <summary>The command that runs, null when none.</summary>
-        public CommandHandler RunningCommand { get; private set; }
+        internal CommandHandler RunningCommand { get; private set; }
 
         /// <summary>1: the command is enabled, 0: disabled.</summary>
         public virtual int GetActivation(int CmdId, SolidEdgeFramework_VALRETIA.Application SEApplication)

@@ -12,8 +12,8 @@ namespace VALRETIA.ToolsBase
     /// </summary>
     public static class WindowsFormHelper
     {
-        public static int DefaultLeftOffset { get; set; } = 10;
-        public static int DefaultTopOffset { get; set; } = 120;
+        private const int DefaultLeftOffset = 10;
+        private const int DefaultTopOffset = 120;
 
         /// <summary>Floats or docks the form at left/top; with change the form keeps the place it has now.</summary>
         public static void SetFormMode(Form form, SolidEdgeFramework_VALRETIA.Application application, bool change, bool floating,

@@ -8,7 +8,7 @@ namespace VALRETIA.ToolsBase.UtilityClasses
     public class PostActionInfo
     {
         /// <summary>The id of the command that started last, 0 when none.</summary>
-        public int CommandID { get; private set; }
+        private int CommandID { get; set; }
 
         public bool DoPostAction { get; set; }
 
