@@ -236,7 +236,7 @@ namespace CamModeler.Tests
                 Assert.Null(s.App.RunningCommand);
                 s.Run(() => { object none = null; s.Tool.StartCommand(0, ref none); });
                 Assert.Equal(new[] { "Not implemented for this document type", "Keine Referenz auf SE Document" }, s.Messages);
-                Assert.Empty(Application.OpenForms.Cast<Form>().Where(f => f.Visible));
+                Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f.Visible);
             }
         }
     }
