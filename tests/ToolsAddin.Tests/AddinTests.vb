@@ -14,7 +14,8 @@ Public Class AddinTests
         Assert.Contains("Using language: en-US", log)
         Assert.Contains("Path exists: True", log)
         Assert.Contains("Licences: NoLicense", log)
-        Assert.Contains("Load tools from", log)
+        Assert.Contains("Found tool CamMod 'CAM Modeler' in VALRETIASEToolCamModeler.dll: index 5", log)
+        Assert.Contains("Tool CAM Modeler (CamMod, index 5, v2, 1.0.0.0): initialised True, enabled True, licensed False, 1 commands", log)
         Assert.Contains("End Setup Environments [14]", log)
         Assert.Contains("Finish AddinOnConnection", log)
         Assert.Equal(vbLf & "SE Tools", host.AddIn.Description)
@@ -29,6 +30,48 @@ Public Class AddinTests
     End Sub
 
     <Fact>
+    Public Sub WithoutLicenceNoToolGetsAButtonAndTheFirstVisibleSwitchSaysSoOnce()
+        UseSettings()
+        Dim host = Connect(visible:=True)
+        Dim app = host.Application
+        Assert.False(Commands.m_AddinTools.Values.Any(Function(t) t.IsLicensed))
+        For Each env As StandInEnvironment In app.Environments
+            Assert.Equal(0, Commands.m_Environments.Item(env.CATID).CommandCount)
+            Assert.Empty(env.Buttons)
+        Next
+
+        Dim shown = DialogsShownBy(Sub()
+                                       app.Documents.Open(NewDocument("Part", ".par"))
+                                       app.Documents.Open(NewDocument("Draft", ".dft"))
+                                   End Sub)
+        Assert.Equal({"SE Tools: Invalid License" & vbLf & "No licence file " & VALRETIA.Tools.VALRETIATools_Licenses.LicenseFileFor(224)}, shown)
+        host.Disconnect()
+
+        host = Connect(visible:=False)
+        Assert.Empty(DialogsShownBy(Sub() host.Application.Documents.Open(NewDocument("Part", ".par"))))
+        host.Disconnect()
+    End Sub
+
+    <Fact>
+    Public Sub OnLineHelpGivesTheToolsHelpPageForItsCommandIds()
+        UseSettings("HelpURLBase", "https://help.example/se")
+        Dim host = Connect()
+        Assert.Equal("https://help.example/se/CamMod/0/index.htm", host.OnLineHelp(500))
+        Assert.Equal("https://help.example/se/CamMod/0/index.htm", host.OnLineHelp(501))
+        ' No tool 7: Solid Edge's own address stays.
+        Assert.Equal("", host.OnLineHelp(700))
+        host.Disconnect()
+    End Sub
+
+    <Fact>
+    Public Sub DisconnectTerminatesEachInitialisedTool()
+        UseSettings("TestMode", 1)
+        Dim host = Connect()
+        host.Disconnect()
+        Assert.Contains("Terminated tool finished: CAM Modeler", LogText())
+    End Sub
+
+    <Fact>
     Public Sub NewerToolsVersionOpensVersionDialogOnceAndItsCheckBoxHidesIt()
         Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "addin-versions-" & Guid.NewGuid().ToString("N"))).FullName
         File.WriteAllText(Path.Combine(folder, "SETOOLS1.txt"), "; version list" & vbLf & "version:1.2.0" & vbLf)
@@ -38,16 +81,17 @@ Public Class AddinTests
         Dim doc As String = NewDocument("Part", ".par")
 
         Dim shown = DialogsShownBy(Sub() host.Application.Documents.Open(doc),
-            Sub(dialog) CType(dialog.Controls("ChkHideThisDialog"), Windows.Forms.CheckBox).Checked = True)
-        Assert.Equal(1, shown.Count)
-        Assert.Contains("A newer version of the SE Tools is available: 1.2.0", shown(0))
-        Assert.Contains("https://www.cadtools.example/tools/download", shown(0))
+            Sub(dialog) If dialog.Name = "VersionDialog" Then CType(dialog.Controls("ChkHideThisDialog"), Windows.Forms.CheckBox).Checked = True)
+        Assert.Equal(2, shown.Count)
+        Assert.StartsWith("SE Tools: Invalid License", shown(0))
+        Assert.Contains("A newer version of the SE Tools is available: 1.2.0", shown(1))
+        Assert.Contains("https://www.cadtools.example/tools/download", shown(1))
         Assert.Empty(DialogsShownBy(Sub() host.Application.Documents.Open(NewDocument("Draft", ".dft"))))
         host.Disconnect()
 
         Assert.Equal(1, Registry.CurrentUser.OpenSubKey(SettingsKey).GetValue("HideNewVersionMessage"))
         host = Connect(visible:=True)
-        Assert.Empty(DialogsShownBy(Sub() host.Application.Documents.Open(doc)))
+        Assert.Equal(1, DialogsShownBy(Sub() host.Application.Documents.Open(doc)).Count)   ' the licence notice only
         Assert.Contains("Version info message is hidden", LogText())
         host.Disconnect()
     End Sub
