@@ -24,5 +24,11 @@ namespace SolidEdgeAssembly_VALRETIA
         }
 
         object DimensionStyles { get; }
+
+        bool InPlaceActivated { get; }
+        bool WeldmentAssembly { get; }
+        bool IsFileFamilyByDocument { get; }
+        AssemblyProperties AssemblyProperties { get; }
+        AssemblyPhysicalProperties PhysicalProperties { get; }
     }
 }

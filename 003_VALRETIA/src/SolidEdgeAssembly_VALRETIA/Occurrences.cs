@@ -13,5 +13,7 @@ namespace SolidEdgeAssembly_VALRETIA
         [global::System.Runtime.InteropServices.DispIdAttribute(0)]
         [return: global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.Interface)]
         SolidEdgeAssembly_VALRETIA.Occurrence Item([global::System.Runtime.InteropServices.In(), global::System.Runtime.InteropServices.MarshalAs(global::System.Runtime.InteropServices.UnmanagedType.Struct)] object Index);
+
+        int Count { get; }
     }
 }

@@ -6,5 +6,43 @@ namespace SolidEdgeDraft_VALRETIA
     {
         /// <summary>A SolidEdgeFrameworkSupport_VALRETIA.DimensionStyles.</summary>
         object DimensionStyles { get; }
+        string Name { get; }
+        /// <summary>The sheet the user works on.</summary>
+        Sheet ActiveSheet { get; }
+        /// <summary>The models the drawing views show, each once, in the order the views name them.</summary>
+        ModelLinks ModelLinks { get; }
     }
+
+    public interface Sheet
+    {
+        DrawingViews DrawingViews { get; }
+    }
+
+    public interface DrawingViews : System.Collections.IEnumerable
+    {
+        int Count { get; }
+        DrawingView Item(object Index);
+    }
+
+    public interface DrawingView
+    {
+        /// <summary>The ModelLink of the model the view shows.</summary>
+        object ModelLink { get; }
+    }
+
+    public interface ModelLinks : System.Collections.IEnumerable
+    {
+        int Count { get; }
+        ModelLink Item(object Index);
+    }
+
+    public interface ModelLink
+    {
+        ModelLinkTypeConstants ModelType { get; }
+        /// <summary>The linked model's document, loaded on demand.</summary>
+        object ModelDocument { get; }
+    }
+
+    /// <summary>The kind of a linked model (the document type's number: 1 part, 3 assembly, 4 sheet metal).</summary>
+    public enum ModelLinkTypeConstants { igModelTypeAssembly = 3 }
 }

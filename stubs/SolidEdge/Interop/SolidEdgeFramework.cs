@@ -33,6 +33,10 @@ namespace SolidEdgeFramework_VALRETIA
         object ActiveDocument { get; }
         DocumentTypeConstants ActiveDocumentType { get; }
         Documents Documents { get; }
+        bool ScreenUpdating { get; set; }
+        bool Interactive { get; set; }
+        /// <summary>Built-in data management: bGet true reads the option into Value, false sets it.</summary>
+        void Get_Set_UseBiDM_SEOption(bool bGet, ref bool Value);
         Environments Environments { get; }
         string ActiveEnvironment { get; }
         void Quit();
@@ -59,6 +63,13 @@ namespace SolidEdgeFramework_VALRETIA
         Application Application { get; }
         DocumentTypeConstants Type { get; }
         void Save();
+        /// <summary>The document's PropertySets.</summary>
+        object Properties { get; }
+        /// <summary>The application.</summary>
+        object Parent { get; }
+        DocumentStatus Status { get; }
+        /// <summary>Summary values (LastSavedBy, DocumentNumber, RevisionNumber) read from the property sets.</summary>
+        object SummaryInfo { get; }
         void Close(object SaveChanges = null, object FileName = null, object RouteWorkbook = null);
         object Variables { get; }
         void SaveAs(string NewName, object ReadOnlyEnforce = null, object CreationLocale = null, object AssemblyDocumentPath = null,
@@ -97,6 +108,15 @@ namespace SolidEdgeFramework_VALRETIA
         void Fit();
     }
 
+    /// <summary>The life-cycle status; 0 available ... 6 unknown, as a list index.</summary>
+    public enum DocumentStatus { igStatusInWork = 1, igStatusUnknown = 6 }
+
+    /// <summary>The material table: gages of sheet-metal documents.</summary>
+    public interface MatTable
+    {
+        void GetCurrentGageName(object Document, ref string GageName);
+    }
+
     /// <summary>The attribute sets of an object (dimension, hole data, model).</summary>
     public interface AttributeSets : IEnumerable
     {
@@ -125,6 +145,8 @@ namespace SolidEdgeFramework_VALRETIA
 
     public interface Properties : IEnumerable
     {
+        /// <summary>The property of that name; throws when there is none.</summary>
+        Property Item(object Index);
         Property Add(string Name, object Value);
     }
 
@@ -132,6 +154,8 @@ namespace SolidEdgeFramework_VALRETIA
     {
         string Name { get; }
         object Value { get; set; }
+        /// <summary>The value's variant type: 3 integer, 5 double, 11 boolean, 31 text, 64 date.</summary>
+        int Type { get; }
     }
 
     public interface Environments : IEnumerable

@@ -14,6 +14,13 @@ namespace SolidEdgePart_VALRETIA
 
     public enum HoleDataUnitsConstants { igHoleDataUnitsMetric = 0, igHoleDataUnitsEnglish }
 
+    /// <summary>How a part's physical properties are known (0: not computed).</summary>
+    public enum PhysicalPropertiesStatusConstants { igPhysicalPropertiesModelBased = 1, igPhysicalPropertiesUserDefined = 2 }
+
+    public enum PartGlobalConstants { igMaterialName = 1 }
+
+    public enum SheetMetalGlobalConstants { igSheetMetalInBetweenThickness = 2 }
+
     public interface PartDocument
     {
         string FullName { get; }
@@ -30,6 +37,13 @@ namespace SolidEdgePart_VALRETIA
         object DimensionStyles { get; }
         void Activate();
         void SaveCopyAs(string NewName);
+        bool HardwareFile { get; }
+        PhysicalPropertiesStatusConstants PhysicalPropertiesStatus { get; }
+        /// <summary>The user-defined values: m³, m², kg.</summary>
+        void GetUserPhysicalProperties(out double Volume, out double Area, out double Mass, ref double[] CenterOfGravity,
+            ref double[] CenterOfVolume, ref double[] GlobalMoments, ref double[] PrincipalAxes, ref double[] PrincipalMoments,
+            ref double[] RadiiOfGyration);
+        void GetGlobalParameter(PartGlobalConstants Parameter, ref object Value);
         void Close(object SaveChanges = null, object FileName = null, object RouteWorkbook = null);
         void MoveToSynchronous(object pFeatureUnk, bool bIgnoreWarnings, bool bExtendSelection, ref int NumberOfFeaturesCausingError,
             ref Array ErrorMessageArray, ref int NumberOfFeaturesCausingWarning, ref Array WarningMessageArray, ref double VolumeDifference);
@@ -53,6 +67,10 @@ namespace SolidEdgePart_VALRETIA
         Holes Holes { get; }
         UserDefinedPatterns UserDefinedPatterns { get; }
         Features Features { get; }
+        /// <summary>Status 1: computed from the model (volume, area; mass from the material's density), else 0.</summary>
+        void GetPhysicalProperties(out int Status, out double Density, out double Accuracy, out double Volume, out double Area,
+            out double Mass, ref double[] CenterOfGravity, ref double[] CenterOfVolume, ref double[] GlobalMoments,
+            ref double[] PrincipalMoments, ref double[] PrincipalAxes, ref double[] RadiiOfGyration, double RelativeAccuracy);
     }
 
     public interface Features : IEnumerable
@@ -201,5 +219,13 @@ namespace SolidEdgePart_VALRETIA
     {
         /// <summary>A SolidEdgeFrameworkSupport_VALRETIA.DimensionStyles.</summary>
         object DimensionStyles { get; }
+        string FullName { get; }
+        Models Models { get; }
+        bool HardwareFile { get; }
+        PhysicalPropertiesStatusConstants PhysicalPropertiesStatus { get; }
+        void GetUserPhysicalProperties(out double Volume, out double Area, out double Mass, ref double[] CenterOfGravity,
+            ref double[] CenterOfVolume, ref double[] GlobalMoments, ref double[] PrincipalAxes, ref double[] PrincipalMoments,
+            ref double[] RadiiOfGyration);
+        void GetGlobalParameter(SheetMetalGlobalConstants Parameter, ref object Value);
     }
 }

@@ -27,6 +27,19 @@ namespace SolidEdge.StandIn
         public string Version { get; set; } = StandInVersion;
         public bool Visible { get; set; }
         public bool DisplayAlerts { get; set; } = true;
+        public bool ScreenUpdating { get; set; } = true;
+        public bool Interactive { get; set; } = true;
+        private bool _useBiDM;
+
+        /// <summary>The option "use built-in data management" (off unless set): bGet reads it into Value, else sets it.</summary>
+        public void Get_Set_UseBiDM_SEOption(bool bGet, ref bool Value)
+        {
+            if (bGet) Value = _useBiDM;
+            else _useBiDM = Value;
+        }
+
+        /// <summary>The material table; it reads the gage from the document's &lt;Material&gt;.</summary>
+        public MatTable GetMaterialTable() => new StandInMaterialTable();
         public bool Quitted { get; private set; }
 
         /// <summary>The object that raises the application events.</summary>

@@ -74,6 +74,13 @@ namespace SolidEdge.StandIn
             return new StandInNamedValue(_doc, a);
         }
 
+        /// <summary>The value of that name; throws when there is none.</summary>
+        public Property Item(object Index)
+        {
+            XElement item = _node.Elements(_itemName).FirstOrDefault(e => (string)e.Attribute("Name") == Convert.ToString(Index));
+            return item == null ? throw new ArgumentException("No " + _itemName + " " + Index + " in " + SetName) : new StandInNamedValue(_doc, item);
+        }
+
         public IEnumerator GetEnumerator() =>
             _node.Elements(_itemName).Select(e => new StandInNamedValue(_doc, e)).ToList().GetEnumerator();
     }
@@ -91,6 +98,22 @@ namespace SolidEdge.StandIn
         }
 
         public string Name => (string)_node.Attribute("Name");
+
+        /// <summary>The variant type by the Type attribute: 3 Integer, 5 Double, 11 Boolean, 64 Date, else 31 (text).</summary>
+        public int Type
+        {
+            get
+            {
+                switch ((string)_node.Attribute("Type"))
+                {
+                    case "Integer": return 3;
+                    case "Double": return 5;
+                    case "Boolean": return 11;
+                    case "Date": return 64;
+                    default: return 31;
+                }
+            }
+        }
 
         /// <summary>A double for Type="Double", else the text.</summary>
         public object Value

@@ -8,7 +8,7 @@ using SolidEdgeFramework_VALRETIA;
 
 namespace SolidEdge.StandIn
 {
-    public class StandInDocument : SolidEdgeDocument
+    public partial class StandInDocument : SolidEdgeDocument
     {
         public const string RootName = "SolidEdgeDocument";
 
@@ -80,6 +80,8 @@ namespace SolidEdge.StandIn
         {
             if ((string)xml.Root.Attribute("Type") == "Part") return new StandInPartDocument(app, xml, fullName);
             if ((string)xml.Root.Attribute("Type") == "Draft") return new StandInDraftDocument(app, xml, fullName);
+            if ((string)xml.Root.Attribute("Type") == "Assembly") return new StandInAssemblyDocument(app, xml, fullName);
+            if ((string)xml.Root.Attribute("Type") == "SheetMetal") return new StandInSheetMetalDocument(app, xml, fullName);
             return new StandInDocument(app, xml, fullName);
         }
 

@@ -13,6 +13,8 @@ namespace SolidEdge.StandIn
     {
         private readonly StandInApplication _app;
         private readonly List<StandInDocument> _docs = new List<StandInDocument>();
+        /// <summary>Documents loaded as components of assemblies or models of drafts, not opened in a window.</summary>
+        private readonly Dictionary<string, StandInDocument> _components = new Dictionary<string, StandInDocument>(StringComparer.OrdinalIgnoreCase);
 
         internal StandInDocuments(StandInApplication app) => _app = app;
 
@@ -37,12 +39,23 @@ namespace SolidEdge.StandIn
             StandInDocument doc = _docs.FirstOrDefault(d => string.Equals(d.FullName, full, StringComparison.OrdinalIgnoreCase));
             if (doc == null)
             {
-                doc = StandInDocument.Load(_app, full);
+                doc = (_components.TryGetValue(full, out StandInDocument loaded) ? loaded : null) ?? StandInDocument.Load(_app, full);
                 _docs.Add(doc);
                 _app.Events.RaiseAfterDocumentOpen(doc);
             }
             Activate(doc);
             return doc;
+        }
+
+        /// <summary>A component's or a linked model's document: the open one, the one loaded before, or the file loaded
+        /// now without opening a window; null when the file does not exist.</summary>
+        internal StandInDocument LoadComponent(string fullName)
+        {
+            string full = Path.GetFullPath(StandInDocument.LocalPath(fullName));
+            StandInDocument doc = _docs.FirstOrDefault(d => string.Equals(d.FullName, full, StringComparison.OrdinalIgnoreCase));
+            if (doc != null || _components.TryGetValue(full, out doc)) return doc;
+            if (!File.Exists(full)) return null;
+            return _components[full] = StandInDocument.Load(_app, full);
         }
 
         internal void Activate(StandInDocument doc)

@@ -4,6 +4,7 @@
 //     <DimensionStyles><DimensionStyle Name="ISO" TerminatorType="TriangleFilled"/></DimensionStyles>
 //     <Sheet Name="Sheet1"><Dimension .../></Sheet>
 //   </SolidEdgeDocument>
+using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
@@ -22,9 +23,15 @@ namespace SolidEdge.StandIn
         public object DimensionStyles => new StandInDimensionStyles(this);
 
         public IList<StandInSheet> Sheets => Root.Elements("Sheet").Select(s => new StandInSheet(this, s)).ToList();
+
+        /// <summary>The sheet with Active="true", else the first.</summary>
+        public Sheet ActiveSheet => Sheets.FirstOrDefault(s => (bool?)s.Node.Attribute("Active") ?? false) ?? Sheets.FirstOrDefault();
+
+        public ModelLinks ModelLinks => new StandInModelLinks(Root.Elements("Sheet").Elements("DrawingView").Select(v => (string)v.Attribute("Model"))
+            .Where(m => m != null).Select(m => new StandInModelLink(this, m)).GroupBy(l => l.FileName, StringComparer.OrdinalIgnoreCase).Select(g => g.First()));
     }
 
-    public class StandInSheet
+    public class StandInSheet : Sheet
     {
         public StandInSheet(StandInDocument document, XElement node)
         {
@@ -37,6 +44,7 @@ namespace SolidEdge.StandIn
         public string Name => (string)Node.Attribute("Name") ?? "";
 
         public IList<StandInDimension> Dimensions => Node.Elements("Dimension").Select(d => new StandInDimension(Document, d)).ToList();
+        public DrawingViews DrawingViews => new StandInDrawingViews(Node.Elements("DrawingView").Select(v => new StandInDrawingView(Document, v)));
     }
 
     /// <summary>The document's table of dimension styles, the &lt;DimensionStyle&gt; elements of &lt;DimensionStyles&gt;.</summary>

@@ -25,7 +25,6 @@ namespace SolidEdge.StandIn
         public ProfileSets ProfileSets => new StandInProfileSets(Root.Elements("ProfileSet").Select(p => new StandInProfileSet(this, p)));
         public Windows Windows => _windows;
         public object DimensionStyles => new StandInDimensionStyles(this);
-        public object Properties => new StandInPropertySets(this);
 
         public DesignEdgebarFeatures DesignEdgebarFeatures =>
             new StandInEdgebarFeatures(RefPlanes.Cast<object>().Concat(Root.Elements("Model").SelectMany(m => StandInModel.FeaturesOf(this, m))));
@@ -66,6 +65,15 @@ namespace SolidEdge.StandIn
         public UserDefinedPatterns UserDefinedPatterns =>
             new StandInUserDefinedPatterns(Node.Elements("UserDefinedPattern").Select(p => new StandInUserDefinedPattern(Document, p)));
         public Features Features => new StandInFeatures(FeaturesOf(Document, Node));
+
+        public void GetPhysicalProperties(out int Status, out double Density, out double Accuracy, out double Volume, out double Area,
+            out double Mass, ref double[] CenterOfGravity, ref double[] CenterOfVolume, ref double[] GlobalMoments,
+            ref double[] PrincipalMoments, ref double[] PrincipalAxes, ref double[] RadiiOfGyration, double RelativeAccuracy)
+        {
+            Status = StandInPhysicalProperties.OfModel(Node, out Density, out Volume, out Area, out Mass) ? 1 : 0;
+            Accuracy = RelativeAccuracy;
+        }
+
         public StandInAttributeSets AttributeSets => new StandInAttributeSets(Document, Node);
 
         internal static IEnumerable<object> FeaturesOf(StandInPartDocument doc, XElement model) =>
