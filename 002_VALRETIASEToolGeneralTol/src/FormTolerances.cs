@@ -6,7 +6,6 @@ using System.Linq;
 using System.Windows.Forms;
 using VALRETIA.Framework.Text;
 using VALRETIA.ToolsBase;
-using SolidEdgeFramework;
 using static VALRETIA.CAD.GeneralTolerances.GeneralToleranceData;
 
 namespace VALRETIA.SETool.GeneralTol
@@ -111,7 +110,7 @@ namespace VALRETIA.SETool.GeneralTol
         {
             StoreCurrentFormPosition(_ToolCommandHandler, _DialogInfo);
 
-            _ToolCommandHandler.BehaviorHnd.SwitchState(BehaviorHandler.ESwitchTransition.Abort);
+            _ToolCommandHandler.BehaviorHnd.SwitchState(BehaviorHandler.ESwitchTransition.S_E_ABORT);
         }
 
         private void FormTolerances_VisibleChanged(object sender, EventArgs e)
@@ -206,7 +205,7 @@ namespace VALRETIA.SETool.GeneralTol
 
         private void FormTolerances_KeyPress(object sender, KeyPressEventArgs e)
         {
-            _ToolCommandHandler.BehaviorHnd.SwitchState(BehaviorHandler.ESwitchTransition.Abort);
+            _ToolCommandHandler.BehaviorHnd.SwitchState(BehaviorHandler.ESwitchTransition.S_E_ABORT);
         }
 
         private void Mouse_MouseClick(short sButton, short sShift, double dX, double dY, double dZ, object pWindowDispatch, int lKeyPointType, object pGraphicDispatch)

@@ -1,4 +1,5 @@
 using VALRETIA.ToolsBase;
+using VALRETIA.ToolsBase.UtilityClasses;
 using System.Linq;
 
 namespace VALRETIA.SETool.GeneralTol

@@ -59,7 +59,7 @@ namespace VALRETIA.SETool.GeneralTol
             ShowErrors(_ConfiguredToleranceData, BHandler.Parent.ToolNls);
 
             if (_ConfiguredToleranceData.ToleranceTables.Count == 0)
-                return BehaviorHandler.EStateResult.Complete;
+                return BehaviorHandler.EStateResult.ESTOP;
 
             // if this is a second dialog step, dialog will be set to hidden suddenly
             // so always show it here and make it active
@@ -68,7 +68,7 @@ namespace VALRETIA.SETool.GeneralTol
             BHandler.ActivateDialog(0); // hier wird indirekt InitDialog() aufgerufen (wenn Instanz erzeugt wird)
 
             return BHandler.SwitchState(
-                BehaviorHandler.ESwitchTransition.NextEvent,
+                BehaviorHandler.ESwitchTransition.ESWITCH_IMMEDIATE,
                   0);
         }
 
@@ -99,7 +99,7 @@ namespace VALRETIA.SETool.GeneralTol
                     _SavedStandard = new SavedToleranceStandard(_SEAsmDoc);
                 }
 
-                return BehaviorHandler.EStateResult.Ok_Stay;
+                return BehaviorHandler.EStateResult.ESTAY;
             }
             else if (cmdHandler.SEApplication.ActiveDocumentType == DocumentTypeConstants.igDraftDocument)
             {
@@ -108,11 +108,11 @@ namespace VALRETIA.SETool.GeneralTol
                 // _Is3DDocument is already false
                 _SavedStandard = new SavedToleranceStandard(_SEDraftDoc);
 
-                return BehaviorHandler.EStateResult.Ok_Stay;
+                return BehaviorHandler.EStateResult.ESTAY;
             }
             else
             {
-                return BehaviorHandler.EStateResult.Error;
+                return BehaviorHandler.EStateResult.ESTOP;
             }
         }
 
@@ -124,7 +124,7 @@ namespace VALRETIA.SETool.GeneralTol
             base.InitDialog(CmdHandler, DialogIndex);
 
             // set Document components
-            if (GetDocument(CmdHandler) != BehaviorHandler.EStateResult.Ok_Stay)
+            if (GetDocument(CmdHandler) != BehaviorHandler.EStateResult.ESTAY)
                 return;
             // get current configuration data
             ToolPrivateOptions options = (CmdHandler.ToolOptions as MyProgramOptions).PrivateConfig;
@@ -180,7 +180,7 @@ namespace VALRETIA.SETool.GeneralTol
 
         public override BehaviorHandler.EStateResult SwitchFunction(BehaviorHandler BHandler, int NewStep, ref int SwitchToStep)
         {
-            BehaviorHandler.EStateResult result = BehaviorHandler.EStateResult.Ok_Stay;
+            BehaviorHandler.EStateResult result = BehaviorHandler.EStateResult.ESTAY;
 
             switch (NewStep)
             {
@@ -194,7 +194,7 @@ namespace VALRETIA.SETool.GeneralTol
                     BHandler.FormHiddenBySteps = true;
                     BHandler.UserPrompt = "";
                     ToolBaseFunctions.SetStatusBar(BHandler.Parent.SEApplication, BHandler.UserPrompt);
-                    result = BehaviorHandler.EStateResult.Complete;
+                    result = BehaviorHandler.EStateResult.ESTOP;
                     break;
                 case (int)ECommandStepStates.SelectDimension:
                     BHandler.FormHiddenBySteps = false;
@@ -229,7 +229,7 @@ namespace VALRETIA.SETool.GeneralTol
                     }
                     catch
                     {
-                        result = BehaviorHandler.EStateResult.Error;
+                        result = BehaviorHandler.EStateResult.ESTOP;
                     }
                     break;
             }
@@ -257,7 +257,7 @@ namespace VALRETIA.SETool.GeneralTol
                                                                         double dX, double dY, double dZ,
                                                                         int lKeyPointType, object pGraphicDispatch)
         {
-            BehaviorHandler.EStateResult actResult = BehaviorHandler.EStateResult.Ok_Stay;
+            BehaviorHandler.EStateResult actResult = BehaviorHandler.EStateResult.ESTAY;
             Framework.Text.NLS nls = BHandler.Parent.ToolNls;
 
             if (pGraphicDispatch == null)
@@ -285,14 +285,14 @@ namespace VALRETIA.SETool.GeneralTol
                         _logger.Debug("Dimension " + selectedDimension.get_Name(Type.Missing) + " unsupported!");
                         BHandler.ExtraPrompt = nls.NLTranslate("PromptMessages", // "language catalog" name, that part must be not translated
                                             "DimNotSupported"); // "table entry name", that part must be not translated
-                        BHandler.SwitchState(BehaviorHandler.ESwitchTransition.Immediate, 0);
+                        BHandler.SwitchState(BehaviorHandler.ESwitchTransition.ESWITCH_IMMEDIATE, 0);
                         return actResult;
                     }
                     if (sShift == KeyboardAlt)
                     {
                         _logger.Debug("ALT key: remove tolerance from dimension " + selectedDimension.get_Name(Type.Missing));
                         _DimChanger.RemoveDimensionTolerance();
-                        BHandler.SwitchState(BehaviorHandler.ESwitchTransition.Immediate, 0);
+                        BHandler.SwitchState(BehaviorHandler.ESwitchTransition.ESWITCH_IMMEDIATE, 0);
                         return actResult;
                     }
 
@@ -303,7 +303,7 @@ namespace VALRETIA.SETool.GeneralTol
                             selectedDimension.get_Name(Type.Missing), _DimChanger.DimensionType, _CurrentTolViewTable.CurrentTableType));
                         BHandler.ExtraPrompt = nls.NLTranslate("PromptMessages", // "language catalog" name, that part must be not translated
                                             "NoTableForDimType"); // "table entry name", that part must be not translated
-                        BHandler.SwitchState(BehaviorHandler.ESwitchTransition.Immediate, 0);
+                        BHandler.SwitchState(BehaviorHandler.ESwitchTransition.ESWITCH_IMMEDIATE, 0);
                         return actResult;
                     }
 
@@ -319,7 +319,7 @@ namespace VALRETIA.SETool.GeneralTol
                     {   // match value found
                         _logger.Debug(string.Format("Change dimension {0} tolerance: {1},{2}", selectedDimension.get_Name(Type.Missing), mini, maxi));
                         _DimChanger.SetDimensionTolerance(mini, maxi);
-                        BHandler.SwitchState(BehaviorHandler.ESwitchTransition.Immediate, 0);
+                        BHandler.SwitchState(BehaviorHandler.ESwitchTransition.ESWITCH_IMMEDIATE, 0);
                         return actResult;
                     }
                     else
@@ -327,13 +327,13 @@ namespace VALRETIA.SETool.GeneralTol
                         _logger.Debug("No matching range in table for dimension " + selectedDimension.get_Name(Type.Missing));
                         BHandler.ExtraPrompt = nls.NLTranslate("PromptMessages", // "language catalog" name, that part must be not translated
                                             "NoDimValueRange"); // "table entry name", that part must be not translated
-                        BHandler.SwitchState(BehaviorHandler.ESwitchTransition.Immediate, 0);
+                        BHandler.SwitchState(BehaviorHandler.ESwitchTransition.ESWITCH_IMMEDIATE, 0);
                         return actResult;
                     }
                 }
                 else if (sButton == RightButton)
                 {
-                    BHandler.SwitchState(BehaviorHandler.ESwitchTransition.Cancel, 0);
+                    BHandler.SwitchState(BehaviorHandler.ESwitchTransition.S_E_ABORT, 0);
                 }
             }
 

@@ -57,6 +57,8 @@ namespace SolidEdgeFramework_VALRETIA
     {
         void Start();
         bool Done { get; set; }
+        /// <summary>The command's mouse: what it locates and the events of clicks in Solid Edge's windows.</summary>
+        Mouse Mouse { get; }
     }
 
     public delegate void ISECommandEvents_TerminateEventHandler();
@@ -68,6 +70,42 @@ namespace SolidEdgeFramework_VALRETIA
 
     public interface Command : DISECommand, ISECommandEvents_Event
     {
+    }
+
+    /// <summary>What the mouse of a command locates: LocateMode 1 one element; AddToLocateFilter(34) dimensions only.</summary>
+    public interface DISEMouse
+    {
+        bool EnabledMove { get; set; }
+        bool EnabledDrag { get; set; }
+        int WindowTypes { get; set; }
+        int LocateMode { get; set; }
+        void ClearLocateFilter();
+        void AddToLocateFilter(int Filter);
+    }
+
+    /// <summary>sButton 1 left, 2 right, 3 middle; sShift 1 Shift, 2 Ctrl, 4 Alt; pGraphicDispatch the located element or null.</summary>
+    public delegate void ISEMouseEvents_MouseClickEventHandler(short sButton, short sShift, double dX, double dY, double dZ,
+        object pWindowDispatch, int lKeyPointType, object pGraphicDispatch);
+
+    public interface ISEMouseEvents_Event
+    {
+        event ISEMouseEvents_MouseClickEventHandler MouseClick;
+    }
+
+    public interface Mouse : DISEMouse, ISEMouseEvents_Event
+    {
+    }
+
+    /// <summary>The layers of a draft sheet (1-based).</summary>
+    public interface Layers
+    {
+        int Count { get; }
+        Layer Item(object Index);
+    }
+
+    public interface Layer
+    {
+        string Name { get; }
     }
 
     /// <summary>Objects drawn highlighted in the document's windows.</summary>
@@ -169,6 +207,7 @@ namespace SolidEdgeFramework_VALRETIA
         string SetName { get; }
         int Count { get; }
         Attribute Add(string Name);
+        void Remove(string Name);
     }
 
     public interface Attribute
@@ -192,6 +231,8 @@ namespace SolidEdgeFramework_VALRETIA
     {
         string Name { get; }
         object Value { get; set; }
+        /// <summary>Removes the property from its set.</summary>
+        void Delete();
     }
 
     public interface Environments : IEnumerable

@@ -34,6 +34,8 @@ namespace SolidEdgeFrameworkSupport_VALRETIA
         DimStyle Style { get; }
         /// <summary>The variable name, as Variables.Translate finds it.</summary>
         string Name { get; }
+        /// <summary>Name as the COM property with its optional argument (Type.Missing).</summary>
+        string get_Name(object Index);
         string Formula { get; set; }
         /// <summary>True: a driving dimension, false: a driven one.</summary>
         bool Constraint { get; set; }
@@ -58,6 +60,12 @@ namespace SolidEdgeFrameworkSupport_VALRETIA
         bool Inspection { get; set; }
         void BringToFront();
         DisplayData GetDisplayData();
+    }
+
+    /// <summary>The PMI (model) annotations of a part, sheet-metal part or assembly: ShowDimensions shows its 3D dimensions.</summary>
+    public interface PMI
+    {
+        bool ShowDimensions { get; set; }
     }
 
     public interface Dimensions : System.Collections.IEnumerable

@@ -43,17 +43,32 @@ namespace VALRETIA.ToolsBase
 
         public CommandHandler Parent { get; }
         public StandardCommandBehavior ToolCommandBehavior { get; }
-        /// <summary>The prompt of the current step, shown in the status bar.</summary>
-        public string UserPrompt { get; set; } = "";
+        private string _userPrompt = "";
+
+        /// <summary>The prompt of the current step, shown in the status bar; a message in ExtraPrompt stands before it.</summary>
+        public string UserPrompt
+        {
+            get => string.IsNullOrEmpty(ExtraPrompt) ? _userPrompt : ExtraPrompt + " " + _userPrompt;
+            set => _userPrompt = value ?? "";
+        }
+
+        /// <summary>A message of the last event (e.g. why a click did nothing), shown before the prompt.</summary>
+        public string ExtraPrompt { get; set; } = "";
         /// <summary>ActivateDialog hides the dialog instead of showing it.</summary>
         public bool FormHiddenBySteps { get; set; }
-        internal int CurrentStep { get; private set; } = -1;
+        public int CurrentStep { get; private set; } = -1;
         internal int IdleStep => _steps.Length > 0 ? _steps[0] : 0;
 
         /// <summary>Shows dialog i of the command (creating it the first time), or hides it when FormHiddenBySteps is set.</summary>
         public void ActivateDialog(int DialogIndex)
         {
             Parent.ShowDialog(DialogIndex, !FormHiddenBySteps);
+        }
+
+        /// <summary>SwitchState from the current step.</summary>
+        public EStateResult SwitchState(ESwitchTransition Transition)
+        {
+            return SwitchState(Transition, CurrentStep);
         }
 
         public EStateResult SwitchState(ESwitchTransition Transition, int Step)

@@ -30,6 +30,10 @@ namespace VALRETIA.ToolsBase
         /// <summary>The dialogs (forms implementing IDialog) the command creates when DoDialog is set.</summary>
         public List<Type> DialogTypes { get; } = new List<Type>();
         public bool DoDialog { get; set; }
+        /// <summary>The command's mouse clicks go to its behaviour (StandardCommandBehavior.MouseClickFunction).</summary>
+        public bool DoMouseEvents { get; set; }
+        public bool DoKeyboardEvents { get; set; }
+        public bool DoCommandBar { get; set; }
     }
 
     /// <summary>The commands a tool offers in one Solid Edge environment (by its CATID, lower case).</summary>

@@ -21,7 +21,7 @@ namespace VALRETIA.ToolsBase
         /// <summary>A dialog of the command: its place and, once created, its form.</summary>
         public class DialogInformation : IDialog.DialogDisplayInformation
         {
-            internal Form Form { get; set; }
+            public Form Form { get; internal set; }
         }
 
         private SolidEdgeFramework_VALRETIA.Command _seCommand;
@@ -44,6 +44,8 @@ namespace VALRETIA.ToolsBase
         public NLS ToolNls { get; }
         public ToolOptions ToolOptions { get; }
         public BehaviorHandler BehaviorHnd { get; private set; }
+        /// <summary>The mouse of the Solid Edge command when CmdDefinition.DoMouseEvents is set, else null.</summary>
+        public SolidEdgeFramework_VALRETIA.Mouse SEMouse { get; private set; }
         public List<DialogInformation> Dialogs { get; } = new List<DialogInformation>();
         /// <summary>The command has ended (or is ending).</summary>
         internal bool Terminated { get; private set; }
@@ -57,6 +59,11 @@ namespace VALRETIA.ToolsBase
                 _seCommand = SEApplication.CreateCommand(CmdDefinition.DoDialog ? SolidEdgeFramework_VALRETIA.CmdType.igCmdDlgBar
                                                                                 : SolidEdgeFramework_VALRETIA.CmdType.igCmd);
                 _seCommand.Terminate += OnTerminate;
+                if (CmdDefinition.DoMouseEvents)
+                {
+                    SEMouse = _seCommand.Mouse;
+                    SEMouse.MouseClick += OnMouseClick;
+                }
                 _seCommand.Start();
             }
             BehaviorHandler.EStateResult result = CmdDefinition.Behavior.InitStep(BehaviorHnd);
@@ -79,6 +86,7 @@ namespace VALRETIA.ToolsBase
             if (Terminated) return;
             Terminated = true;
             if (_seCommand != null) _seCommand.Terminate -= OnTerminate;
+            if (SEMouse != null) SEMouse.MouseClick -= OnMouseClick;
             BehaviorHnd.EnterIdleStep();
             for (int i = 0; i < Dialogs.Count; i++)
             {
@@ -91,6 +99,13 @@ namespace VALRETIA.ToolsBase
             }
             ToolBaseFunctions.SetStatusBar(SEApplication, "");
             Parent.CommandEnded(this);
+        }
+
+        private void OnMouseClick(short sButton, short sShift, double dX, double dY, double dZ, object pWindowDispatch, int lKeyPointType,
+            object pGraphicDispatch)
+        {
+            if (!Terminated)
+                CmdDefinition.Behavior.MouseClickFunction(BehaviorHnd, sButton, sShift, dX, dY, dZ, lKeyPointType, pGraphicDispatch);
         }
 
         /// <summary>Shows dialog i (created and placed the first time) or hides it.</summary>

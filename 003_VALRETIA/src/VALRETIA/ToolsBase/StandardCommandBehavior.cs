@@ -38,6 +38,16 @@ namespace VALRETIA.ToolsBase
         {
         }
 
+        /// <summary>
+        /// A click in Solid Edge's window while the command runs (CommandDefinition.DoMouseEvents): sButton 1 left, 2 right;
+        /// sShift 1 Shift, 2 Ctrl, 4 Alt; pGraphicDispatch the element the mouse located, or null.
+        /// </summary>
+        public virtual BehaviorHandler.EStateResult MouseClickFunction(BehaviorHandler BHandler, short sButton, short sShift,
+            double dX, double dY, double dZ, int lKeyPointType, object pGraphicDispatch)
+        {
+            return BehaviorHandler.EStateResult.ESTAY;
+        }
+
         /// <summary>The command is interrupted by another one.</summary>
         public virtual void DeactivateEventFunction(BehaviorHandler BHandler)
         {

@@ -1,7 +1,9 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Xml.Linq;
+using VALRETIA.Framework.Config;
 
 namespace VALRETIA.ToolsBase
 {
@@ -19,10 +21,47 @@ namespace VALRETIA.ToolsBase
         public ToolOptions(string globalPath, string toolName)
         {
             string userPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "VALRETIA", "VALRETIA_Tools");
+            GlobalPath = globalPath ?? "";
+            UserPreferencesPath = userPath;
             GlobalPrefsFilename = string.IsNullOrEmpty(globalPath) ? "" : Path.Combine(globalPath, toolName + ".xml");
             PrivatePrefsFilename = Path.Combine(userPath, toolName + ".xml");
             PrivateCommonPrefsFilename = Path.Combine(userPath, "VALRETIA_Tools.xml");
+            _Options = new ProgramOptions(PrivatePrefsFilename, GlobalPrefsFilename);
         }
+
+        /// <summary>The option blocks the tool registers, read from and written to the files.</summary>
+        protected ProgramOptions _Options;
+        /// <summary>The global preferences could not be read.</summary>
+        protected bool _GlobalPrefError;
+
+        /// <summary>The folder of the global preferences (the tools' shared settings and data), "" when none is given.</summary>
+        public string GlobalPath { get; } = "";
+        /// <summary>The folder of the user's options.</summary>
+        public string UserPreferencesPath { get; } = "";
+        /// <summary>The folder, under UserPreferencesPath, of global preferences upgraded to a newer version.</summary>
+        public string PrivateUpgradePath => "Upgrade";
+        /// <summary>The global preferences file (GlobalPrefsFilename), "" without a global path.</summary>
+        public string OptionsFilename => GlobalPrefsFilename;
+        public string GlobalConfigFullFilename => GlobalPrefsFilename;
+        /// <summary>The tool's global blocks were read from the global preferences file.</summary>
+        public bool HasGlobalPrefs => _Options?.GlobalOptionsRead ?? false;
+
+        /// <summary>Writes the global blocks into a new file (e.g. upgraded to a newer version); false when it fails.</summary>
+        public bool SaveToNewOptionsFile(string fileName, ProgramOptions options, List<VersionableOptions> optionList)
+        {
+            try
+            {
+                ProgramOptions.Write(fileName, optionList);
+                return true;
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+        }
+
+        /// <summary>Writes the user's option blocks into the private file.</summary>
+        public void SaveMyUserChanges() => _Options?.SavePrivate();
 
         public string GlobalPrefsFilename { get; } = "";
         public string PrivatePrefsFilename { get; } = "";

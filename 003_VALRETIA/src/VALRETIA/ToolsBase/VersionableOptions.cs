@@ -1,5 +1,6 @@
 using System.ComponentModel;
 using System.Xml.Serialization;
+using VALRETIA.Framework.Config;
 
 namespace VALRETIA.ToolsBase
 {
@@ -18,6 +19,29 @@ namespace VALRETIA.ToolsBase
         [Browsable(false)]
         public int FilePrefsVersion { get; set; }
 
-        public abstract void UpgradePropertiesFromPrevious(VersionableOptions prevOptions);
+        /// <summary>The version of this block's class, which the file's version (FilePrefsVersion) is compared with.</summary>
+        [Browsable(false)]
+        public int ToolPrefsVersion => PreferenceVersion;
+
+        /// <summary>Takes the values of the previous version's block; a block without one keeps its own.</summary>
+        public virtual void UpgradePropertiesFromPrevious(VersionableOptions prevOptions)
+        {
+        }
+
+        /// <summary>
+        /// Brings the block from the version the file holds (fromVersion) to this class's: the previous versions' blocks are
+        /// read from the global file and upgraded first, then this block takes their values.
+        /// </summary>
+        public void Upgrade(int fromVersion, ProgramOptions options)
+        {
+            VersionableOptions previous = PreviousOptionsTemplate;
+            if (previous != null && previous.PreferenceVersion >= fromVersion)
+            {
+                options?.ReadGlobalBlock(previous);
+                previous.Upgrade(fromVersion, options);
+                UpgradePropertiesFromPrevious(previous);
+            }
+            FilePrefsVersion = PreferenceVersion;
+        }
     }
 }

@@ -12,8 +12,9 @@ namespace VALRETIA.ToolsBase
     /// </summary>
     public static class WindowsFormHelper
     {
-        private const int DefaultLeftOffset = 10;
-        private const int DefaultTopOffset = 120;
+        /// <summary>The place of a form whose own place is off the screens or outside the main window.</summary>
+        public static int DefaultLeftOffset { get; set; } = 10;
+        public static int DefaultTopOffset { get; set; } = 120;
 
         /// <summary>Floats or docks the form at left/top; with change the form keeps the place it has now.</summary>
         public static void SetFormMode(Form form, SolidEdgeFramework_VALRETIA.Application application, bool change, bool floating,

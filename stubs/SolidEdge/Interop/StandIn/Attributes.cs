@@ -59,6 +59,12 @@ namespace SolidEdge.StandIn
 
         public SolidEdgeFramework_VALRETIA.Attribute Add(string Name) => AddValue(Name);
 
+        public void Remove(string Name)
+        {
+            _node.Elements(_itemName).Where(e => (string)e.Attribute("Name") == Name).Remove();
+            _doc.Dirty = true;
+        }
+
         public Property Add(string Name, object Value)
         {
             StandInNamedValue property = AddValue(Name);
@@ -91,6 +97,12 @@ namespace SolidEdge.StandIn
         }
 
         public string Name => (string)_node.Attribute("Name");
+
+        public void Delete()
+        {
+            _node.Remove();
+            _doc.Dirty = true;
+        }
 
         /// <summary>A double for Type="Double", else the text.</summary>
         public object Value

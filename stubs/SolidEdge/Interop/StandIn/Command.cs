@@ -1,6 +1,6 @@
 // Stand-in for a Solid Edge command that an add-in creates (Application.CreateCommand; the host is not rebuilt):
 // Start makes it the running command (ending the one that ran) and raises BeforeCommandRun; setting Done ends it:
-// its Terminate event, then AfterCommandRun, both with its command id.
+// its Terminate event, then AfterCommandRun, both with its command id. Its Mouse (Mouse.cs) raises the clicks.
 using SolidEdgeFramework_VALRETIA;
 
 namespace SolidEdge.StandIn
@@ -18,6 +18,9 @@ namespace SolidEdge.StandIn
 
         public int CommandID { get; }
         public bool Running { get; private set; }
+        /// <summary>The command's mouse; Click plays a click in Solid Edge's window.</summary>
+        public StandInMouse StandInMouse { get; } = new StandInMouse();
+        public Mouse Mouse => StandInMouse;
 
         public event ISECommandEvents_TerminateEventHandler Terminate;
 

@@ -30,6 +30,8 @@ namespace SolidEdge.StandIn
 
         public string SystemName => (string)Node.Attribute("SystemName") ?? Name;
 
+        public string get_Name(object Index) => Name;
+
         public DimTypeConstants DimensionType =>
             (DimTypeConstants)Enum.Parse(typeof(DimTypeConstants), "igDimType" + ((string)Node.Attribute("Type") ?? "Linear"));
 

@@ -8,7 +8,7 @@ using SolidEdgeFramework_VALRETIA;
 
 namespace SolidEdge.StandIn
 {
-    public class StandInDocument : SolidEdgeDocument
+    public partial class StandInDocument : SolidEdgeDocument
     {
         public const string RootName = "SolidEdgeDocument";
 
@@ -88,6 +88,12 @@ namespace SolidEdge.StandIn
         /// <summary>The document's variables: its dimensions, wherever they stand in the XML.</summary>
         public object Variables => new StandInVariables(this);
 
+        /// <summary>The document's own attribute sets, the &lt;AttributeSet&gt; elements of the root.</summary>
+        public StandInAttributeSets AttributeSets => new StandInAttributeSets(this, Root);
+
+        /// <summary>The display of the model's PMI (3D) dimensions, the root's &lt;PMI ShowDimensions="false"/&gt; (shown without it).</summary>
+        public SolidEdgeFrameworkSupport_VALRETIA.PMI PMI => new StandInPMI(this);
+
         /// <summary>The document's highlight sets, kept in memory while it is open.</summary>
         public HighlightSets HighlightSets { get; } = new StandInHighlightSets();
 
@@ -115,6 +121,25 @@ namespace SolidEdge.StandIn
         {
             if (SaveChanges is bool save && save) Save();
             StandInApplication.StandInDocuments.Remove(this);
+        }
+    }
+
+    public class StandInPMI : SolidEdgeFrameworkSupport_VALRETIA.PMI
+    {
+        private readonly StandInDocument _doc;
+
+        public StandInPMI(StandInDocument doc) => _doc = doc;
+
+        public bool ShowDimensions
+        {
+            get => (bool?)_doc.Root.Element("PMI")?.Attribute("ShowDimensions") ?? true;
+            set
+            {
+                XElement pmi = _doc.Root.Element("PMI");
+                if (pmi == null) _doc.Root.Add(pmi = new XElement("PMI"));
+                pmi.SetAttributeValue("ShowDimensions", value ? "true" : "false");
+                _doc.Dirty = true;
+            }
         }
     }
 }

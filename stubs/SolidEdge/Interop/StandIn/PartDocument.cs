@@ -25,7 +25,6 @@ namespace SolidEdge.StandIn
         public ProfileSets ProfileSets => new StandInProfileSets(Root.Elements("ProfileSet").Select(p => new StandInProfileSet(this, p)));
         public Windows Windows => _windows;
         public object DimensionStyles => new StandInDimensionStyles(this);
-        public object Properties => new StandInPropertySets(this);
 
         public DesignEdgebarFeatures DesignEdgebarFeatures =>
             new StandInEdgebarFeatures(RefPlanes.Cast<object>().Concat(Root.Elements("Model").SelectMany(m => StandInModel.FeaturesOf(this, m))));

@@ -39,7 +39,7 @@ namespace VALRETIA.Framework.Text
 
         public string AppName { get; set; } = "";
         public string LangFilePath { get; set; } = "";
-        /// <summary>The last error of loading a language file, "" when it was read.</summary>
+        /// <summary>The last error of loading a language file or of a lookup, "" when it was read or found.</summary>
         public string LastError { get; private set; } = "";
 
         /// <summary>Setting it reads the language file of that language.</summary>
@@ -81,9 +81,11 @@ namespace VALRETIA.Framework.Text
             if (!_texts.TryGetValue(key, out string text))
             {
                 rc = NLS_NOT_FOUND;
+                LastError = $"Key '{key}' not found";
                 return key;
             }
             rc = NLS_OK;
+            LastError = "";
             return Substitute(text, args, ref rc);
         }
 

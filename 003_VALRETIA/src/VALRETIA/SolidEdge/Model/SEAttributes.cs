@@ -41,6 +41,21 @@ namespace VALRETIA.SolidEdge.Model
             SetValue(element, name, value);
         }
 
+        /// <summary>Adds the set AttributeListName to the object unless it has it.</summary>
+        public void CreateAttrSet(object element)
+        {
+            if (FindSet(element, AttributeListName) == null)
+                Sets(element).Add(AttributeListName);
+        }
+
+        /// <summary>Removes the attribute from the set AttributeListName, if it is there.</summary>
+        public void DeleteAttributeByName(object element, string name)
+        {
+            AttributeSet set = FindSet(element, AttributeListName);
+            if (set != null && FindAttribute(set, name) != null)
+                set.Remove(name);
+        }
+
         public void DeleteAttributeSetByName(object element, string setName)
         {
             if (FindSet(element, setName) != null)
