@@ -238,7 +238,6 @@ namespace VALRETIA.SETool.GeneralTol
             TStripTolDimType.Text = _ToolCommandHandler.ToolNls.NLTranslate("Table", ViewToleranceData.CurrentTableType.ToString());
             this.TStripComboTolStandard.Items.Clear();
             this.TStripComboTolStandard.Items.AddRange(ViewToleranceData.SelectableTableNames);
-            this.TStripComboTolStandard.SelectedIndex = 0;
             this.TStripComboTolStandard.SelectedItem = ViewToleranceData.CurrentToleranceStandard;
 
             ShowSavedToleranceStandard(ViewToleranceData.SavedToleranceStandardDisplay);

@@ -56,16 +56,16 @@ namespace VALRETIA.SETool.GeneralTol
             
             BHandler.UserPrompt = "";
 
-            ShowErrors(_ConfiguredToleranceData, BHandler.Parent.ToolNls);
-
-            if (_ConfiguredToleranceData.ToleranceTables.Count == 0)
-                return BehaviorHandler.EStateResult.ESTOP;
-
             // if this is a second dialog step, dialog will be set to hidden suddenly
             // so always show it here and make it active
             BHandler.FormHiddenBySteps = false;
 
             BHandler.ActivateDialog(0); // hier wird indirekt InitDialog() aufgerufen (wenn Instanz erzeugt wird)
+
+            ShowErrors(_ConfiguredToleranceData, BHandler.Parent.ToolNls);
+
+            if (_ConfiguredToleranceData.ToleranceTables.Count == 0)
+                return BehaviorHandler.EStateResult.ESTOP;
 
             return BHandler.SwitchState(
                 BehaviorHandler.ESwitchTransition.ESWITCH_IMMEDIATE,
@@ -202,10 +202,9 @@ namespace VALRETIA.SETool.GeneralTol
                         "PromptMessages", // "language catalog" name, that part must be not translated
                         "SelectDim"); // "table entry name", that part must be not translated
 
-                    _ChangedSelectedDimensionDisplay = false;
                     if ( (_Is3DDocument) && (IsInBase3DEnvironment(BHandler.Parent.SEApplication)) )
                     {
-                        _ChangedSelectedDimensionDisplay = DimensionChanger.Visibility3DDimensions(BHandler.Parent.SEApplication, true);
+                        _ChangedSelectedDimensionDisplay |= DimensionChanger.Visibility3DDimensions(BHandler.Parent.SEApplication, true);
                     }
 
                     ToolBaseFunctions.SetStatusBar(BHandler.Parent.SEApplication, BHandler.UserPrompt);
