@@ -1,6 +1,8 @@
 // The stand-in Solid Edge window (the host CAD system is not rebuilt): the add-in's buttons of the active
 // environment, grouped by ribbon tab and group, kept enabled and labelled by OnCommandUpdateUI and run by
-// OnCommand; the active document's content as a tree.
+// OnCommand; the active document's content as a tree and its dimensions as a list: a click on a dimension there is a
+// click in Solid Edge's graphic window, raised as the running command's mouse event with the dimension located
+// (left, Alt+left, right ...), a click on the list's empty space one on nothing.
 using System;
 using System.Drawing;
 using System.IO;
@@ -15,6 +17,7 @@ namespace SolidEdge.StandIn
         private readonly StandInAddInHost _host;
         private readonly ToolStrip _ribbon = new ToolStrip { ImageScalingSize = new Size(32, 32) };
         private readonly TreeView _content = new TreeView { Dock = DockStyle.Fill };
+        private readonly ListBox _dimensions = new ListBox { Dock = DockStyle.Right, Width = 300, IntegralHeight = false };
         private readonly ToolStripStatusLabel _status = new ToolStripStatusLabel();
         private readonly Timer _updateTimer = new Timer { Interval = 500 };
 
@@ -32,13 +35,15 @@ namespace SolidEdge.StandIn
             var statusBar = new StatusStrip();
             statusBar.Items.Add(_status);
             Controls.Add(_content);
+            Controls.Add(_dimensions);
             Controls.Add(_ribbon);
             Controls.Add(menu);
             Controls.Add(statusBar);
             MainMenuStrip = menu;
 
             host.Application.Events.AfterEnvironmentActivate += env => BeginInvokeIfReady(ShowActiveDocument);
-            _updateTimer.Tick += (s, e) => UpdateButtons();
+            _updateTimer.Tick += (s, e) => { UpdateButtons(); ShowDimensions(); };
+            _dimensions.MouseUp += (s, e) => ClickDimension(e);
             Load += (s, e) => { ShowActiveDocument(); _updateTimer.Start(); };
             FormClosed += (s, e) => _updateTimer.Stop();
         }
@@ -88,6 +93,37 @@ namespace SolidEdge.StandIn
             _content.Nodes.Clear();
             if (doc != null) _content.Nodes.Add(Node(doc.Root));
             _content.ExpandAll();
+            ShowDimensions();
+        }
+
+        /// <summary>The dimensions of the active document that can be seen (PMI ones only while the model shows them).</summary>
+        private StandInDimension[] VisibleDimensions()
+        {
+            StandInDocument doc = ActiveDocument;
+            if (doc == null) return new StandInDimension[0];
+            return doc.Root.Descendants("Dimension").Select(d => new StandInDimension(doc, d))
+                .Where(d => !d.IsPMI || (doc.PMI.ShowDimensions && !d.HidePMI)).ToArray();
+        }
+
+        /// <summary>Lists the dimensions with their values and tolerances, when they changed.</summary>
+        private void ShowDimensions()
+        {
+            string[] lines = VisibleDimensions().Select(d => $"{d.Name} ({d.DimensionType.ToString().Replace("igDimType", "")}) {d.Value} " +
+                $"{d.DisplayType.ToString().Replace("igDimDisplay", "")} {d.PrimaryUpperTolerance} {d.PrimaryLowerTolerance}").ToArray();
+            if (lines.SequenceEqual(_dimensions.Items.Cast<string>())) return;
+            _dimensions.Items.Clear();
+            _dimensions.Items.AddRange(lines);
+        }
+
+        /// <summary>A click in the graphic window on the dimension under the mouse: button 1 left, 2 right, 3 middle; shift 1 Shift, 2 Ctrl, 4 Alt.</summary>
+        private void ClickDimension(MouseEventArgs e)
+        {
+            int index = _dimensions.IndexFromPoint(e.Location);
+            StandInDimension[] dims = VisibleDimensions();
+            short button = (short)(e.Button == MouseButtons.Right ? 2 : e.Button == MouseButtons.Middle ? 3 : 1);
+            short shift = (short)(((ModifierKeys & Keys.Shift) != 0 ? 1 : 0) | ((ModifierKeys & Keys.Control) != 0 ? 2 : 0) | ((ModifierKeys & Keys.Alt) != 0 ? 4 : 0));
+            _host.Application.RunningCommand?.StandInMouse.Click(button, shift, index >= 0 && index < dims.Length ? dims[index] : null);
+            ShowDimensions();
         }
 
         private static TreeNode Node(XElement element)
