@@ -151,6 +151,7 @@ namespace GeneralTol.Tests
             foreach (Form f in Application.OpenForms.Cast<Form>().ToList()) f.Dispose();
             Tool.TerminateTool();
             App.Quit();
+            Directory.Delete(Folder, true);
         }
     }
 }

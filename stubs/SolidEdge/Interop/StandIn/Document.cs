@@ -80,6 +80,7 @@ namespace SolidEdge.StandIn
         {
             if ((string)xml.Root.Attribute("Type") == "Part") return new StandInPartDocument(app, xml, fullName);
             if ((string)xml.Root.Attribute("Type") == "Draft") return new StandInDraftDocument(app, xml, fullName);
+            if ((string)xml.Root.Attribute("Type") == "SheetMetal") return new StandInSheetMetalDocument(app, xml, fullName);
             return new StandInDocument(app, xml, fullName);
         }
 
