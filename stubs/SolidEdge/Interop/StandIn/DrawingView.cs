@@ -27,6 +27,7 @@ namespace SolidEdge.StandIn
 
         public StandInDocument Draft { get; }
         public XElement Node { get; }
+        public string Name => (string)Node.Attribute("Name") ?? "";
 
         /// <summary>The link to the model the view shows, null for a view without one.</summary>
         public object ModelLink => Node.Attribute("Model") == null ? null : new StandInModelLink(Draft, (string)Node.Attribute("Model"));

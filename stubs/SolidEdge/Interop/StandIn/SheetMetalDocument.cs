@@ -1,6 +1,6 @@
 // Stand-in for a Solid Edge sheet-metal part (the host is not rebuilt): a document of Type="SheetMetal" with its
-// <Model> (its measured volume and area, PhysicalProperties.cs), its <Material> with Gage and Thickness, and the
-// properties every document has (Document.Properties.cs).
+// <Model> (its measured volume and area, PhysicalProperties.cs), its <Material> with Gage and Thickness, and what
+// every document has (dimensions, PMI display, attribute sets, Document.cs; properties, Document.Properties.cs).
 using System.Linq;
 using System.Xml.Linq;
 using SolidEdgePart_VALRETIA;
