@@ -16,6 +16,16 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub ButtonIconIsTheImageOfImagesElseOfTheMacroFolderElseTheCloud()
+        Dim getIconPath = GetType(VALRETIAAddin).Assembly.GetType("ToolsAddin.Commands").GetMethod("GetIconPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim macroFolder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "addin-macro-" & Guid.NewGuid().ToString("N"))).FullName
+        File.WriteAllText(Path.Combine(macroFolder, "Macro.png"), "")
+        Assert.Equal(AddinFolder & "\Images\Wolke.png", getIconPath.Invoke(Nothing, {"Wolke.png", macroFolder}))
+        Assert.Equal(Path.Combine(macroFolder, "Macro.png"), getIconPath.Invoke(Nothing, {"Macro.png", macroFolder}))
+        Assert.Equal(AddinFolder & "\Images\Wolke.png", getIconPath.Invoke(Nothing, {"Missing.png", macroFolder}))
+    End Sub
+
+    <Fact>
     Public Sub VersionListNamesNewerToolsAndSolidEdgeUpdatesOnly()
         Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "addin-versions-" & Guid.NewGuid().ToString("N"))).FullName
         UseSettings("VersionListURL", New Uri(folder).AbsoluteUri & "/SETOOLS{0}.txt")
