@@ -8,7 +8,7 @@ Imports VALRETIA.SETool.ModelInfoFactory
 ''' checked rows. Drafts to open are queued in ToolBase.ToolPostActionInfo.
 ''' </summary>
 Public Class ModelsAndDrafts
-    Implements VALRETIA.Winforms.IDialog
+    Implements VALRETIA.ToolsBase.IDialog
 
 
     '' Fields =======================================================================================================================================================
@@ -17,25 +17,25 @@ Public Class ModelsAndDrafts
     ''' Initialised so the field is never Nothing before SetDialogInfo, which replaces it and forces
     ''' floating display.
     ''' </summary>
-    Private _DialogInfo As VALRETIA.Winforms.IDialog.DialogDisplayInformation = New VALRETIA.Winforms.IDialog.DialogDisplayInformation ' Class for program internal display of dialogs
+    Private _DialogInfo As VALRETIA.ToolsBase.IDialog.DialogDisplayInformation = New VALRETIA.ToolsBase.IDialog.DialogDisplayInformation ' Class for program internal display of dialogs
     Private _FormDataLoaded As Boolean = False
 
     '' Interface Implementation =====================================================================================================================================
-    Friend Sub SetDialogInfo(ByVal CHandler As CommandHandler, ByVal DInfo As VALRETIA.Winforms.IDialog.DialogDisplayInformation) _
-        Implements VALRETIA.Winforms.IDialog.SetDialogInfo
+    Friend Sub SetDialogInfo(ByVal CHandler As CommandHandler, ByVal DInfo As VALRETIA.ToolsBase.IDialog.DialogDisplayInformation) _
+        Implements VALRETIA.ToolsBase.IDialog.SetDialogInfo
         _ToolCommandHandler = CHandler
         _DialogInfo = DInfo
         _DialogInfo.DialogFloating = True
-        Dim config = _ToolCommandHandler.ToolOptions.PrivateConfig
+        Dim config = CType(_ToolCommandHandler.ToolOptions, MyProgramOptions).PrivateConfig
     End Sub
 
-    Friend Function GetDialogInfo(ByVal CHandler As CommandHandler) As VALRETIA.Winforms.IDialog.DialogDisplayInformation _
-        Implements VALRETIA.Winforms.IDialog.GetDialogInfo
+    Friend Function GetDialogInfo(ByVal CHandler As CommandHandler) As VALRETIA.ToolsBase.IDialog.DialogDisplayInformation _
+        Implements VALRETIA.ToolsBase.IDialog.GetDialogInfo
         Return _DialogInfo
     End Function
 
     Public Sub UpdateFormDisplay() _
-        Implements VALRETIA.Winforms.IDialog.UpdateFormDisplay
+        Implements VALRETIA.ToolsBase.IDialog.UpdateFormDisplay
 
         ' The result of FillFormInfo is ignored here, and _FormDataLoaded keeps its value.
         FillFormInfo(VALRETIATool.ManagedMode)
@@ -119,7 +119,7 @@ Public Class ModelsAndDrafts
 
 
         ' Closing always reports OK to the behavior handler, however the dialog was closed.
-        _ToolCommandHandler.BehaviorHnd.SwitchState(BehaviorHandler.SwitchTransition.Next, CmdEvent.OK)
+        _ToolCommandHandler.BehaviorHnd.SwitchState(BehaviorHandler.ESwitchTransition.CloseDialog, 0)
     End Sub
 
     Private Sub ModelsAndDrafts_Resize(ByVal sender As Object, ByVal e As System.EventArgs) _

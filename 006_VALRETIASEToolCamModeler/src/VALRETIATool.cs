@@ -304,7 +304,7 @@ namespace VALRETIA.SETool.CamModeler
                 _TCConnection = SE_Teamcenter.GetTCState(_SEApplication);
             }
             _ToolOptions.ModelConfig.TeamcenterOn = false;
-            if ((_TCModeOffline == true) || (_TCConnection >= SE_Teamcenter.ETCMode.Loggedon))
+            if ((_TCModeOffline == true) || (_TCConnection >= SE_Teamcenter.ETCMode.LoggedIn))
             {
                 _ToolOptions.ModelConfig.TeamcenterOn = true;
                 _ToolOptions.ModelConfig.WorkspaceName = SE_Teamcenter.WorkspaceName;

@@ -47,6 +47,9 @@ namespace BrightIdeasSoftware
             return row;
         }
 
+        /// <summary>The objects of the checked rows.</summary>
+        public IList CheckedObjects => Items.Cast<ListViewItem>().Where(i => i.Checked).Select(i => i.Tag).ToList();
+
         private ListViewItem RowOf(object o) => Items.Cast<ListViewItem>().FirstOrDefault(i => Equals(i.Tag, o));
 
         public void CheckObject(object modelObject) => SetChecked(modelObject, true);
@@ -78,20 +81,30 @@ namespace BrightIdeasSoftware
         public void EndInit() { }
     }
 
-    /// <summary>A column that shows each object's aspect: the value of its property or field named AspectName.</summary>
+    /// <summary>The text a column shows for an aspect's value.</summary>
+    public delegate string AspectToStringConverterDelegate(object value);
+
+    /// <summary>A column that shows each object's aspect: the value of its property or field named AspectName (a dotted
+    /// name follows the path, e.g. "File.Name"), as text or as AspectToStringConverter makes it.</summary>
     public class OLVColumn : ColumnHeader
     {
         public string AspectName { get; set; }
+        public AspectToStringConverterDelegate AspectToStringConverter { get; set; }
 
         /// <summary>The aspect's value as text, "" when the object has no such property or field.</summary>
         internal string GetStringValue(object rowObject)
         {
             if (rowObject == null || string.IsNullOrEmpty(AspectName)) return "";
             const BindingFlags flags = BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance;
-            Type type = rowObject.GetType();
-            PropertyInfo property = type.GetProperty(AspectName, flags);
-            object value = property != null ? property.GetValue(rowObject, null) : type.GetField(AspectName, flags)?.GetValue(rowObject);
-            return Convert.ToString(value);
+            object value = rowObject;
+            foreach (string name in AspectName.Split('.'))
+            {
+                if (value == null) return "";
+                Type type = value.GetType();
+                PropertyInfo property = type.GetProperty(name, flags);
+                value = property != null ? property.GetValue(value, null) : type.GetField(name, flags)?.GetValue(value);
+            }
+            return AspectToStringConverter != null ? AspectToStringConverter(value) : Convert.ToString(value);
         }
     }
 }

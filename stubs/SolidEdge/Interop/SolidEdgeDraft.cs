@@ -38,6 +38,8 @@ namespace SolidEdgeDraft_VALRETIA
 
     public interface ModelLink
     {
+        /// <summary>The linked model's full file name.</summary>
+        string FileName { get; }
         ModelLinkTypeConstants ModelType { get; }
         /// <summary>The linked model's document, loaded on demand.</summary>
         object ModelDocument { get; }

@@ -98,7 +98,23 @@ namespace SolidEdgeFramework_VALRETIA
     {
         void GetTeamCenterMode(out bool bTeamCenterMode);
         void GetPDMCachePath(out string CachePath);
+        /// <summary>Downloads (bOnlyDownload) a file of the item revision into the cache.</summary>
+        void CheckOutDocumentsFromTeamCenterServer(string bstrItemId, string bstrItemRevId, bool bOnlyDownload, string bstrFileName,
+            DocumentDownloadLevel eDownloadLevel);
+        /// <summary>The kind of session: "Online", "Offline" (the server is not reached) or "Concept".</summary>
+        string SessionMode { get; }
+        /// <summary>The item revision a file (a dataset) belongs to and the dataset's state; false when Teamcenter has no such file.
+        /// ModifiedSeconds: the dataset's last change, in seconds since 1970 (UTC).</summary>
+        bool GetDatasetInfo(string FileName, out string ItemId, out string ItemRevId, out string ItemName, out string ItemType,
+            out string Status, out string CheckedOutBy, out int ModifiedSeconds);
+        /// <summary>Where-used: the file names of the drafts whose views show the model file.</summary>
+        string[] GetWhereUsedDrafts(string ModelFileName);
+        /// <summary>The item types: each key with the name shown for it.</summary>
+        void GetItemTypes(out string[] Keys, out string[] DisplayNames);
     }
+
+    /// <summary>How far a download from Teamcenter follows the links of the file.</summary>
+    public enum DocumentDownloadLevel { SEECDownloadFirstLevel = 1 }
 
     public interface Documents : IEnumerable
     {
@@ -108,6 +124,8 @@ namespace SolidEdgeFramework_VALRETIA
             object RecognizeFeaturesIfPartTemplate = null, object RevisionRuleOption = null,
             object StopFileOpenIfRevisionRuleNotApplicable = null);
         void Close();
+        /// <summary>Opens the document without a window, leaving the active document as it is.</summary>
+        object OpenInBackground(string Filename);
     }
 
     public interface SolidEdgeDocument

@@ -29,6 +29,18 @@ namespace VALRETIA.ToolsBase
         /// <summary>The user's options common to all tools.</summary>
         public string PrivateCommonPrefsFilename { get; } = "";
 
+        /// <summary>Writes the user's options (the tool's private blocks) to PrivatePrefsFilename; a tool without any writes nothing.</summary>
+        public virtual void SaveMyUserChanges()
+        {
+        }
+
+        /// <summary>Writes the blocks (IToolOptions.ToXML) under one root element to the file, making its folder.</summary>
+        protected static void WriteOptions(string fileName, params string[] blocks)
+        {
+            Directory.CreateDirectory(Path.GetDirectoryName(fileName));
+            new XDocument(new XElement("Options", blocks.Select(b => XElement.Parse(b)))).Save(fileName);
+        }
+
         /// <summary>The block of type T stored in the file, else the defaults given.</summary>
         protected static T ReadOptions<T>(string fileName, T defaults) where T : IToolOptions<T>
         {

@@ -47,6 +47,10 @@ namespace SolidEdge.StandIn
             return doc;
         }
 
+        /// <summary>A document loaded without a window (the one open or loaded before, if any); the active document stays.</summary>
+        public object OpenInBackground(string Filename) =>
+            LoadComponent(Filename) ?? throw new FileNotFoundException("No such document: " + Filename, Filename);
+
         /// <summary>A component's or a linked model's document: the open one, the one loaded before, or the file loaded
         /// now without opening a window; null when the file does not exist.</summary>
         internal StandInDocument LoadComponent(string fullName)

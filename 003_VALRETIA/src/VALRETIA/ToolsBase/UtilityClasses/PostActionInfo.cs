@@ -12,9 +12,13 @@ namespace VALRETIA.ToolsBase.UtilityClasses
 
         public bool DoPostAction { get; set; }
 
+        /// <summary>The drafts to open after the command.</summary>
+        public System.Collections.Generic.List<string> DraftsToOpen { get; } = new System.Collections.Generic.List<string>();
+
         public virtual void ClearActions()
         {
             CommandID = 0;
+            DraftsToOpen.Clear();
         }
 
         public void BeforeCommandRun(int commandId)
