@@ -20,7 +20,9 @@ Friend Module ObjectListViewHelper
         Olv.CheckBoxes = True
         Olv.FullRowSelect = True
         Olv.AllColumns(0).Text = Nls.GetNLString("Cmd1.ColItem", rc)
+        Olv.AllColumns(0).Width = 140
         Olv.AllColumns(1).Text = Nls.GetNLString("Cmd1.ColElement", rc)
+        Olv.AllColumns(1).Width = 90
         AddColumn(Olv, "ItemIdAndRev", Nls.GetNLString("Cmd1.ColItemIdRev", rc))
         AddColumn(Olv, "AsmLevel", Nls.GetNLString("Cmd1.ColLevel", rc))
         AddColumn(Olv, "ModelFile.Status", Nls.GetNLString("Cmd1.ColStatus", rc))

@@ -17,13 +17,13 @@ Friend Class TeamcenterModelInfo
         _Offline = Offline
         _TC = TC
         _CachePath = CachePath
-        Dim itemId As String = "", revId As String = "", name As String = "", type As String = "", status As String = "", user As String = ""
+        Dim tcItem As String = "", tcRevision As String = "", tcName As String = "", tcType As String = "", status As String = "", user As String = ""
         Dim seconds As Integer
-        If Not (Offline OrElse TC Is Nothing) AndAlso TC.GetDatasetInfo(OccDocInfo.FullFileName, itemId, revId, name, type, status, user, seconds) Then
-            ItemID = itemId
-            RevID = revId
-            ItemName = name
-            ItemType = type
+        If Not (Offline OrElse TC Is Nothing) AndAlso TC.GetDatasetInfo(OccDocInfo.FullFileName, tcItem, tcRevision, tcName, tcType, status, user, seconds) Then
+            ItemID = tcItem
+            RevID = tcRevision
+            ItemName = tcName
+            ItemType = tcType
             ModelFile = New BaseFileInfo(OccDocInfo.FullFileName, seconds)
             ModelFile.Status = status
             SetCheckedOut(ModelFile, user)
@@ -62,9 +62,9 @@ Friend Class TeamcenterModelInfo
     End Sub
 
     Private Sub RereadDraft(ByVal Draft As BaseFileInfo)
-        Dim itemId As String = "", revId As String = "", name As String = "", type As String = "", status As String = "", user As String = ""
+        Dim tcItem As String = "", tcRevision As String = "", tcName As String = "", tcType As String = "", status As String = "", user As String = ""
         Dim seconds As Integer
-        If _TC IsNot Nothing AndAlso Not _Offline Then _TC.GetDatasetInfo(Draft.FileName, itemId, revId, name, type, status, user, seconds)
+        If _TC IsNot Nothing AndAlso Not _Offline Then _TC.GetDatasetInfo(Draft.FileName, tcItem, tcRevision, tcName, tcType, status, user, seconds)
         Draft.Refresh(seconds)
         Draft.Status = status
         SetCheckedOut(Draft, user)
