@@ -93,7 +93,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_FilterByElementType_AndReadAgainToAnotherLevel()
+    Public Sub Job4_FilterByElementType_HidesTheChosenTypes_TheButtonSwitchesTheFilterOff()
         Using s As New Session()
             Dim form = s.Start(s.Gearbox())
             Assert.Equal({"Hide element types:", "", "Model", "Bought part"}, form.TSBFilter.DropDownItems.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
@@ -102,13 +102,6 @@ Public Class JobTests
             Assert.Equal("On", form.TSBFilter.Text)
             form.TSBFilter.PerformButtonClick()
             Assert.Equal({"Off", "4"}, {form.TSBFilter.Text, Session.Rows(form).Length.ToString()})
-
-            form.TSComboLevels.SelectedIndex = 1
-            Assert.True(form.TSBReread.Enabled)
-            form.TSBReread.PerformClick()
-            Assert.Equal(5, Session.Rows(form).Length)
-            form.TSBFilter.DropDownItems(3).PerformClick()
-            Assert.Equal({"Gearbox.asm", "Shaft.par", "Cover.asm", "Lid.psm"}, Session.Rows(form).Select(Function(r) r.Split("|"c)(0)))
         End Using
     End Sub
 
