@@ -69,27 +69,15 @@ End Class
 ''' The global options: the folders whose models are of a class (element type) of their own.
 ''' </summary>
 Public Class ToolGlobalOptions
-    Implements IToolOptions(Of ToolGlobalOptions)
+    Inherits OptionsBlock(Of ToolGlobalOptions)
 
     Public Property FilterDirectories As New List(Of ClassifiedDirectory)
 
-    Public ReadOnly Property IsGlobal() As Boolean Implements IToolOptions(Of ToolGlobalOptions).IsGlobal
+    Public Overrides ReadOnly Property IsGlobal() As Boolean
         Get
             Return True
         End Get
     End Property
-
-    Public Function ToXML() As String Implements IToolOptions(Of ToolGlobalOptions).ToXML
-        Return OptionsXml.ToXML(Me)
-    End Function
-
-    Public Function FromXML(ByVal serialString As String) As ToolGlobalOptions Implements IToolOptions(Of ToolGlobalOptions).FromXML
-        Return OptionsXml.FromXML(Of ToolGlobalOptions)(serialString)
-    End Function
-
-    Public Function ShallowCopy() As ToolGlobalOptions Implements IToolOptions(Of ToolGlobalOptions).ShallowCopy
-        Return CType(MemberwiseClone(), ToolGlobalOptions)
-    End Function
 
 End Class
 
@@ -97,7 +85,7 @@ End Class
 ''' The user's options: the dialog's place and size, the widths of the list's columns (file system and Teamcenter).
 ''' </summary>
 Public Class ToolPrivateOptions
-    Implements IToolOptions(Of ToolPrivateOptions)
+    Inherits OptionsBlock(Of ToolPrivateOptions)
 
     Public Property FormFloating As Boolean = True
     Public Property Left As Integer
@@ -107,42 +95,37 @@ Public Class ToolPrivateOptions
     Public Property FileSystemColumnWidths As New List(Of Integer)
     Public Property TeamcenterColumnWidths As New List(Of Integer)
 
-    Public ReadOnly Property IsGlobal() As Boolean Implements IToolOptions(Of ToolPrivateOptions).IsGlobal
+    Public Overrides ReadOnly Property IsGlobal() As Boolean
         Get
             Return False
         End Get
     End Property
 
-    Public Function ToXML() As String Implements IToolOptions(Of ToolPrivateOptions).ToXML
-        Return OptionsXml.ToXML(Me)
-    End Function
-
-    Public Function FromXML(ByVal serialString As String) As ToolPrivateOptions Implements IToolOptions(Of ToolPrivateOptions).FromXML
-        Return OptionsXml.FromXML(Of ToolPrivateOptions)(serialString)
-    End Function
-
-    Public Function ShallowCopy() As ToolPrivateOptions Implements IToolOptions(Of ToolPrivateOptions).ShallowCopy
-        Return CType(MemberwiseClone(), ToolPrivateOptions)
-    End Function
-
 End Class
 
 ''' <summary>
-''' An option block as XML (XmlSerializer), the block's class name its element.
+''' An option block stored as XML (XmlSerializer), its class name the element.
 ''' </summary>
-Friend Module OptionsXml
+Public MustInherit Class OptionsBlock(Of T As OptionsBlock(Of T))
+    Implements IToolOptions(Of T)
 
-    Friend Function ToXML(ByVal block As Object) As String
+    Public MustOverride ReadOnly Property IsGlobal() As Boolean Implements IToolOptions(Of T).IsGlobal
+
+    Public Function ToXML() As String Implements IToolOptions(Of T).ToXML
         Using writer As New StringWriter()
-            Call New XmlSerializer(block.GetType()).Serialize(writer, block)
+            Call New XmlSerializer(GetType(T)).Serialize(writer, Me)
             Return writer.ToString()
         End Using
     End Function
 
-    Friend Function FromXML(Of T)(ByVal serialString As String) As T
+    Public Function FromXML(ByVal serialString As String) As T Implements IToolOptions(Of T).FromXML
         Using reader As New StringReader(serialString)
             Return CType(New XmlSerializer(GetType(T)).Deserialize(reader), T)
         End Using
     End Function
 
-End Module
+    Public Function ShallowCopy() As T Implements IToolOptions(Of T).ShallowCopy
+        Return CType(MemberwiseClone(), T)
+    End Function
+
+End Class
