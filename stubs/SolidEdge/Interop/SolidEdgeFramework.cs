@@ -51,6 +51,8 @@ namespace SolidEdgeFramework_VALRETIA
         object SolidEdgeTCE { get; }
         /// <summary>The handle of Solid Edge's main window.</summary>
         int HWnd { get; }
+        /// <summary>The state of the main window (SeWindowState).</summary>
+        int WindowState { get; }
     }
 
     /// <summary>The kind of an add-in command: igCmdDlgBar for a command with its own dialogs.</summary>
@@ -61,18 +63,57 @@ namespace SolidEdgeFramework_VALRETIA
     {
         void Start();
         bool Done { get; set; }
+        /// <summary>The command's mouse: what it locates and the events of clicks in Solid Edge's windows.</summary>
+        Mouse Mouse { get; }
     }
 
     public delegate void ISECommandEvents_TerminateEventHandler();
+    public delegate void ISECommandEvents_ActivateEventHandler();
+    public delegate void ISECommandEvents_DeactivateEventHandler();
+    public delegate void ISECommandEvents_IdleEventHandler(int lCount, out bool pbMore);
+    public delegate void ISECommandEvents_KeyPressEventHandler(ref short KeyAscii);
 
+    /// <summary>A command's events: Activate when it becomes the active command (after Start), Deactivate when another
+    /// command interrupts it, Idle while Solid Edge waits, KeyPress for a key, Terminate when it ends.</summary>
     public interface ISECommandEvents_Event
     {
         event ISECommandEvents_TerminateEventHandler Terminate;
+        event ISECommandEvents_ActivateEventHandler Activate;
+        event ISECommandEvents_DeactivateEventHandler Deactivate;
+        event ISECommandEvents_IdleEventHandler Idle;
+        event ISECommandEvents_KeyPressEventHandler KeyPress;
     }
 
     public interface Command : DISECommand, ISECommandEvents_Event
     {
     }
+
+    /// <summary>What the mouse of a command locates: LocateMode 1 one element; AddToLocateFilter(34) dimensions only.</summary>
+    public interface DISEMouse
+    {
+        bool EnabledMove { get; set; }
+        bool EnabledDrag { get; set; }
+        int WindowTypes { get; set; }
+        int LocateMode { get; set; }
+        void ClearLocateFilter();
+        void AddToLocateFilter(int Filter);
+    }
+
+    /// <summary>sButton 1 left, 2 right, 3 middle; sShift 1 Shift, 2 Ctrl, 4 Alt; pGraphicDispatch the located element or null.</summary>
+    public delegate void ISEMouseEvents_MouseClickEventHandler(short sButton, short sShift, double dX, double dY, double dZ,
+        object pWindowDispatch, int lKeyPointType, object pGraphicDispatch);
+
+    public interface ISEMouseEvents_Event
+    {
+        event ISEMouseEvents_MouseClickEventHandler MouseClick;
+    }
+
+    public interface Mouse : DISEMouse, ISEMouseEvents_Event
+    {
+    }
+
+    /// <summary>The state of Solid Edge's main window (0: shown normally).</summary>
+    public enum SeWindowState { igWindowMinimized = 1 }
 
     /// <summary>Objects drawn highlighted in the document's windows.</summary>
     public interface HighlightSets

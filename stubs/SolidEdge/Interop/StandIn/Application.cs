@@ -102,6 +102,7 @@ namespace SolidEdge.StandIn
 
         /// <summary>The handle of the stand-in's main window (set by the stand-in program), 0 without one.</summary>
         public int HWnd { get; set; }
+        public int WindowState { get; set; }
 
         /// <summary>Solid Edge runs its pending idle work; the stand-in has none.</summary>
         public void DoIdle()
