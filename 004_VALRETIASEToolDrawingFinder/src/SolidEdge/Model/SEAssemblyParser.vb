@@ -395,7 +395,7 @@ Class SEAssemblyParser
         If ProcessThis And (parserOptions.SEVersion >= 221) Then
             If thisOcc.IsInternalComponent Then
                 ProcessThis = parserOptions.EnableInternalComponents
-            ElseIf fileKey.StartsWith("/") Then
+            ElseIf fileKey.StartsWith("/") AndAlso Not IO.File.Exists(fileKey) Then
                 ' Leaf where filename for old data has become a just a path
                 fileKey = parentInfo.OccurrencePath + fileKey
                 ProcessThis = parserOptions.EnableSpecialComponents
@@ -433,7 +433,7 @@ Class SEAssemblyParser
         If ProcessThis And (parserOptions.SEVersion >= 221) Then
             If thisSubOcc.IsInternalComponent Then
                 ProcessThis = parserOptions.EnableInternalComponents
-            ElseIf fileKey.StartsWith("/") Then
+            ElseIf fileKey.StartsWith("/") AndAlso Not IO.File.Exists(fileKey) Then
                 ' Leaf where filename for old data has become a just a path
                 fileKey = parentInfo.OccurrencePath + fileKey
                 ProcessThis = parserOptions.EnableSpecialComponents
