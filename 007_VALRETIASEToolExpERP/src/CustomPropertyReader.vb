@@ -90,7 +90,7 @@ Public Class CustomPropertyReader
     End Function
 
     Private Sub ReleaseCOM(ByVal this As Object)
-        If this IsNot Nothing Then
+        If this IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(this) Then
             System.Runtime.InteropServices.Marshal.ReleaseComObject(this)
         End If
     End Sub

@@ -167,7 +167,7 @@ Public Class TransferOptions
     ''' Appends the allowed values, e.g. {"A","B"} gives ' "A", "B"' after the error text.
     ''' </summary>
     Private Function ReportValidValidStrings(ErrorText As String, ValidList As List(Of String))
-        Dim sb As New Text.StringBuilder
+        Dim sb As New System.Text.StringBuilder
         sb.Append(ErrorText)
         sb.AppendLine()
         sb.AppendLine("Possible values:")

@@ -57,7 +57,7 @@ Public Class OutputOptions
     ''' <summary>
     ''' This property has no category attribute, so a property grid lists it outside "General".
     ''' </summary>
-    Public Property DoTrailingSeparators As Boolean
+    Public Property DoTrailingSeparators As Boolean Implements Framework.Interfaces.ITransferOutputOptions.DoTrailingSeparators
 
     ''' <summary>
     ''' Show message box when export is finished
@@ -109,7 +109,7 @@ Public Class OutputOptions
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property DoBOMBottomUp As Boolean
+    Public Property DoBOMBottomUp As Boolean Implements Framework.Interfaces.ITransferOutputOptions.DoBOMBottomUp
 
     ''' <summary>
     ''' Hidden from the property grid, so it can only be changed in code or through stored settings.

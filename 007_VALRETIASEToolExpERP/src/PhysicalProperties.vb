@@ -18,9 +18,9 @@ Public Class PhysicalProperties
 
         ' Only the ordinary part and sheet-metal types are handled here, and the synchronous types
         ' take the Else branch. GetModels and GetUserPhysicalProp accept both kinds.
-        If seDoc.Type = SolidEdgeConstant_VALRETIA.DocumentTypeConstants.igPartDocument Then
+        If seDoc.Type = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igPartDocument Then
             Return DirectCast(seDoc, PartDocument).PhysicalPropertiesStatus
-        ElseIf seDoc.Type = SolidEdgeConstant_VALRETIA.DocumentTypeConstants.igSheetMetalDocument Then
+        ElseIf seDoc.Type = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igSheetMetalDocument Then
             Return DirectCast(seDoc, SheetMetalDocument).PhysicalPropertiesStatus
         Else
             Return Nothing
@@ -34,7 +34,7 @@ Public Class PhysicalProperties
     Public Shared Function AsmPhysicalStatus(ByVal seDoc As SolidEdgeDocument) As Boolean
         If seDoc Is Nothing Then Return False
 
-        If seDoc.Type = SolidEdgeConstant_VALRETIA.DocumentTypeConstants.igAssemblyDocument Then
+        If seDoc.Type = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igAssemblyDocument Then
             Return DirectCast(seDoc, AssemblyDocument).PhysicalProperties.IsUpToDate
         Else
             Return False

@@ -1,5 +1,6 @@
-Imports VALRETIA.Framework.Interfaces.ITransferOptions
-Imports VALRETIA.SETool.ExpERP.SolidEdge.Model
+Imports TransferField = VALRETIA.Framework.Interfaces.ITransferOptions.TransferField
+Imports TransferFieldData = VALRETIA.Framework.Interfaces.ITransferOptions.TransferFieldData
+Imports VALRETIA.SETool.DrawingFinder.SolidEdge.Model
 
 Public Class SEModelParser
     Implements VALRETIA.Framework.Interfaces.ITransferInputParser
@@ -68,7 +69,7 @@ Public Class SEModelParser
     Private _SrcNodeElements() As String = System.Enum.GetNames(GetType(ESourceNode))
     Private _SrcBOMElements() As String = System.Enum.GetNames(GetType(ESourceBOM))
     Private _SrcTypes() As String = System.Enum.GetNames(GetType(ESourceType))
-    Private _AsmParser As SolidEdge.Model.SEAssemblyParser
+    Private _AsmParser As DrawingFinder.SolidEdge.Model.SEAssemblyParser
     Private _tranferOptions As TransferOptions = Nothing
     Private _PropertyFields As List(Of TransferField)
     Private _MaterialFields As List(Of TransferField)
@@ -143,7 +144,7 @@ Public Class SEModelParser
         End Set
     End Property
 
-    Public Property UniqueAsmElementList As List(Of Framework.Interfaces.ITransferOptions.TransferElement) Implements Framework.Interfaces.ITransferInputParser.UniqueAsmElements
+    Public Property UniqueAsmElementList As List(Of Framework.Interfaces.ITransferOptions.TransferElement) Implements Framework.Interfaces.ITransferInputParser.UniqueAsmElementList
 
     Public Property NodeCount As Integer Implements Framework.Interfaces.ITransferInputParser.NodeCount
         Get
@@ -295,13 +296,13 @@ Public Class SEModelParser
     End Sub
 
     Private Function GetAssemblyParser() As SEAssemblyParser
-        Dim parser = New SolidEdge.Model.SEAssemblyParser()
+        Dim parser = New DrawingFinder.SolidEdge.Model.SEAssemblyParser()
         ' New Version needs at least "major.minor" in the application version string, or it
         ' throws.
         parser.ParserOptions.SEVersion = New Version(VALRETIATool.SEApplication.Version).Major
-        parser.ParserOptions.ParseMode = SolidEdge.Model.AssemblyParserOptions.EParseMode.ParseUniqueAssembliesTopDown
+        parser.ParserOptions.ParseMode = DrawingFinder.SolidEdge.Model.AssemblyParserOptions.EParseMode.ParseUniqueAssembliesTopDown
         If _doBOMBottomUp = True Then
-            parser.ParserOptions.ParseMode = SolidEdge.Model.AssemblyParserOptions.EParseMode.ParseUniqueAssembliesBottomUp
+            parser.ParserOptions.ParseMode = DrawingFinder.SolidEdge.Model.AssemblyParserOptions.EParseMode.ParseUniqueAssembliesBottomUp
         End If
         parser.ParserOptions.FollowOccurrences = True
         parser.ParserOptions.VisitEachNode = True

@@ -1,7 +1,7 @@
 Imports SolidEdgeFramework_VALRETIA
 Imports SolidEdgePart_VALRETIA
 Imports VALRETIA.SolidEdge.Basic
-Imports VALRETIA.SETool.ExpERP.SolidEdge.Model
+Imports VALRETIA.SETool.DrawingFinder.SolidEdge.Model
 
 ''' <summary>
 ''' One exportable element. It wraps a component's document info and reads the configured transfer
@@ -25,7 +25,7 @@ Public Class SETransferElement
    Private _ModelType As ESEModelType
 
    Private _ModelDoc As SolidEdgeDocument = Nothing
-   Private _OccDocElement As SolidEdge.Model.OccurrenceDocumentInfo = Nothing
+   Private _OccDocElement As DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo = Nothing
    Private _Fullname As String
 
    Private _Formater As ValueFormater
@@ -45,7 +45,7 @@ Public Class SETransferElement
       _Formater = formater
    End Sub
 
-   Public Sub New(ByVal OccElement As SolidEdge.Model.OccurrenceDocumentInfo,
+   Public Sub New(ByVal OccElement As DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo,
                   ByVal TOptions As Framework.Interfaces.ITransferOptions,
                   ByVal formater As ValueFormater)
       MyBase.New()
@@ -169,7 +169,7 @@ Public Class SETransferElement
       End Get
    End Property
 
-   Public ReadOnly Property ElementDocInfo() As SolidEdge.Model.OccurrenceDocumentInfo
+   Public ReadOnly Property ElementDocInfo() As DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo
       Get
          Return _OccDocElement
       End Get
@@ -253,10 +253,10 @@ Public Class SETransferElement
    ''' Reads a field of SubTrElement as it appears under the assembly node AsmOccInfo. BL fields
    ''' aggregate all matching child lines, and PARENT fields read the assembly node itself.
    ''' </summary>
-   Public Sub GetStructureValue(ByVal AsmOccInfo As SolidEdge.Model.OccurrenceNodeInfo,
+   Public Sub GetStructureValue(ByVal AsmOccInfo As DrawingFinder.SolidEdge.Model.OccurrenceNodeInfo,
                                 ByVal SubTrElement As SETransferElement,
                                 ByVal Field As Framework.Interfaces.ITransferOptions.TransferField,
-                                ByVal TransElementDict As Dictionary(Of SolidEdge.Model.OccurrenceDocumentInfo, SETransferElement),
+                                ByVal TransElementDict As Dictionary(Of DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo, SETransferElement),
                                 ByVal FieldData As Framework.Interfaces.ITransferOptions.TransferFieldData)
       Try
 
@@ -492,7 +492,7 @@ Public Class SETransferElement
       Select Case Field.SourceNameString.ToLower
          Case "name"
             Dim materialName As Object = Nothing
-            _ModelDoc.GetGlobalParameter(PartGlobalConstants.igMaterialName, materialName)
+            CObj(_ModelDoc).GetGlobalParameter(PartGlobalConstants.igMaterialName, materialName)
             FieldData.InValue = materialName.ToString
             _Formater.FormatValue(FieldData.InValue, FieldData, Field)
 
@@ -514,7 +514,7 @@ Public Class SETransferElement
          Case "thickness"
             If _ModelType = ESEModelType.Sheet Then
                Dim xvalue As Object = Nothing
-               _ModelDoc.GetGlobalParameter(SheetMetalGlobalConstants.igSheetMetalInBetweenThickness, xvalue)
+               CObj(_ModelDoc).GetGlobalParameter(SheetMetalGlobalConstants.igSheetMetalInBetweenThickness, xvalue)
                If TypeOf xvalue Is Double Then
                   ' Solid Edge stores lengths in meters, so e.g. 0.0015 becomes 1.5 mm. A value
                   ' that is not a Double leaves OutValue empty.
@@ -760,11 +760,11 @@ Public Class SETransferElement
    End Class
 #End Region
 
-   Private Sub GetBomLineValueExpanded(ByVal AsmInfo As SolidEdge.Model.OccurrenceNodeInfo,
+   Private Sub GetBomLineValueExpanded(ByVal AsmInfo As DrawingFinder.SolidEdge.Model.OccurrenceNodeInfo,
                                        ByVal SubTrElement As SETransferElement,
                                        ByVal SourceElement As SEModelParser.ESourceBOM,
                                        ByVal Field As Framework.Interfaces.ITransferOptions.TransferField,
-                                       ByVal TransElementDict As Dictionary(Of SolidEdge.Model.OccurrenceDocumentInfo, SETransferElement),
+                                       ByVal TransElementDict As Dictionary(Of DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo, SETransferElement),
                                        ByVal FieldData As Framework.Interfaces.ITransferOptions.TransferFieldData,
                                        ByVal Filter As List(Of Framework.Interfaces.ITransferOptions.TransferField))
       ' The default is stored while the type is still string; readers that set ValueType
@@ -797,9 +797,9 @@ Public Class SETransferElement
       FieldData.OutValue = MyFieldData.ResultValue
    End Sub
 
-   Private Sub GetBomLineBomValue(ByVal o As SolidEdge.Model.OccurrenceNodeInfo,
+   Private Sub GetBomLineBomValue(ByVal o As DrawingFinder.SolidEdge.Model.OccurrenceNodeInfo,
                                   ByVal Field As Framework.Interfaces.ITransferOptions.TransferField,
-                                  ByVal TransElementDict As Dictionary(Of SolidEdge.Model.OccurrenceDocumentInfo, SETransferElement),
+                                  ByVal TransElementDict As Dictionary(Of DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo, SETransferElement),
                                   ByVal MyFieldData As TransferFieldDataEx)
 
       Dim ohTrElement As SETransferElement
@@ -864,7 +864,7 @@ Public Class SETransferElement
       End Select
    End Sub
 
-   Private Sub GetBomLineOccValue(ByVal o As SolidEdge.Model.OccurrenceNodeInfo,
+   Private Sub GetBomLineOccValue(ByVal o As DrawingFinder.SolidEdge.Model.OccurrenceNodeInfo,
                                   ByVal Field As Framework.Interfaces.ITransferOptions.TransferField,
                                   ByVal MyFieldData As TransferFieldDataEx)
 
@@ -900,7 +900,7 @@ Public Class SETransferElement
       End Select
    End Sub
 
-   Private Sub GetBomLineUserValue(ByVal o As SolidEdge.Model.OccurrenceNodeInfo,
+   Private Sub GetBomLineUserValue(ByVal o As DrawingFinder.SolidEdge.Model.OccurrenceNodeInfo,
                                    ByVal Field As Framework.Interfaces.ITransferOptions.TransferField,
                                    ByVal MyFieldData As TransferFieldDataEx)
       ' An unknown SourceType falls back to String, so user values are then joined as text.
@@ -910,9 +910,9 @@ Public Class SETransferElement
       End If
    End Sub
 
-   Private Sub GetNodeInfoValue(ByVal NodeInfo As SolidEdge.Model.OccurrenceNodeInfo,
+   Private Sub GetNodeInfoValue(ByVal NodeInfo As DrawingFinder.SolidEdge.Model.OccurrenceNodeInfo,
                                 ByVal Field As Framework.Interfaces.ITransferOptions.TransferField,
-                                ByVal TransElementDict As Dictionary(Of SolidEdge.Model.OccurrenceDocumentInfo, SETransferElement),
+                                ByVal TransElementDict As Dictionary(Of DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo, SETransferElement),
                                 ByRef FieldData As Framework.Interfaces.ITransferOptions.TransferFieldData)
       ' Looked up before the field check, so a node missing from TransElementDict throws even for
       ' an unknown field name.

@@ -185,7 +185,7 @@ Friend Module ToolBase
     ''' </summary>
     ''' <param name="this">the object to release</param>
     Friend Sub ReleaseCOM(ByVal this As Object)
-        If Not this Is Nothing Then
+        If Not this Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(this) Then
             ' Exceptions from ReleaseComObject are not caught here; a non-COM object makes it
             ' throw ArgumentException.
             System.Runtime.InteropServices.Marshal.ReleaseComObject(this)

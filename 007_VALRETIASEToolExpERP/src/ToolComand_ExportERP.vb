@@ -84,20 +84,20 @@ Friend Class ToolComand_ExportERP
         Dim TheOutput As New OutputFormatter(VALRETIATool.MyOptions.PrefsTransfer.AllowMultipleRevisions, VALRETIATool.MyOptions.PrefsOutput.DoNodeOutput)
 
         ' Shared flag, set again on every run.
-        SolidEdge.Model.OccurrenceDocumentInfo.CollectSEOccDocuments = True
-        Dim TopElementInfo As SolidEdge.Model.OccurrenceDocumentInfo = Nothing
+        DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo.CollectSEOccDocuments = True
+        Dim TopElementInfo As DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo = Nothing
         Select Case Doc.Type
             Case SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igAssemblyDocument
-                TopElementInfo = New SolidEdge.Model.OccurrenceDocumentInfo(CType(Doc, SolidEdgeAssembly_VALRETIA.AssemblyDocument))
+                TopElementInfo = New DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo(CType(Doc, SolidEdgeAssembly_VALRETIA.AssemblyDocument))
             Case SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igPartDocument
-                TopElementInfo = New SolidEdge.Model.OccurrenceDocumentInfo(CType(Doc, SolidEdgePart_VALRETIA.PartDocument))
+                TopElementInfo = New DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo(CType(Doc, SolidEdgePart_VALRETIA.PartDocument))
             Case SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igSheetMetalDocument
-                TopElementInfo = New SolidEdge.Model.OccurrenceDocumentInfo(CType(Doc, SolidEdgePart_VALRETIA.SheetMetalDocument))
+                TopElementInfo = New DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo(CType(Doc, SolidEdgePart_VALRETIA.SheetMetalDocument))
             Case Else
 
                 ' Unsupported types get an empty info; a ModelType of 0 below is reported as an
                 ' undefined top element.
-                TopElementInfo = New SolidEdge.Model.OccurrenceDocumentInfo()
+                TopElementInfo = New DrawingFinder.SolidEdge.Model.OccurrenceDocumentInfo()
         End Select
 
 

@@ -1,6 +1,7 @@
-Imports VALRETIA.Framework.Interfaces.ITransferOptions.SEModelParser
+Imports VALRETIA.SETool.ExpERP.SEModelParser
 Imports System.Globalization
-Imports VALRETIA.Framework.Interfaces.ITransferOptions
+Imports TransferField = VALRETIA.Framework.Interfaces.ITransferOptions.TransferField
+Imports TransferFieldData = VALRETIA.Framework.Interfaces.ITransferOptions.TransferFieldData
 Imports log4net
 
 ''' <summary>
