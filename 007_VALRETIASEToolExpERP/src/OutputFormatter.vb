@@ -237,7 +237,7 @@ Public Class OutputFormatter
                     For Each bomLine As List(Of ITransferOptions.TransferFieldData) In bomDataList
                         _LineCount = 0
                         For Each field In bomLine
-                            overallConversionSuccess = file.WriteLine(GetNextDataLine(inParser.TConfig.StructureFields, bomLine, _OutOptions.EnableFieldTitles, _OutOptions.BomTitleSeparator), True)
+                            overallConversionSuccess = file.WriteLine(GetNextDataLine(inParser.TConfig.StructureFields, bomLine, _OutOptions.EnableBomTitles, _OutOptions.BomTitleSeparator), True)
                             If Not overallConversionSuccess Then
                                 Exit For
                             End If
@@ -373,7 +373,7 @@ Public Class OutputFormatter
             For Each bomLine As List(Of ITransferOptions.TransferFieldData) In dataList
                 _LineCount = 0
                 For Each field In bomLine
-                    success = tFile.WriteLine(GetNextDataLine(inParser.TConfig.StructureFields, bomLine, _OutOptions.EnableFieldTitles, _OutOptions.BomTitleSeparator), True)
+                    success = tFile.WriteLine(GetNextDataLine(inParser.TConfig.StructureFields, bomLine, _OutOptions.EnableBomTitles, _OutOptions.BomTitleSeparator), True)
                     If Not success Then
                         Exit For
                     End If

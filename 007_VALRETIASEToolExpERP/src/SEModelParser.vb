@@ -84,6 +84,7 @@ Public Class SEModelParser
 
         _tranferOptions = tOptions
         _OutputFormater = outputFormater
+        Call InitClassVariables(tOptions)
 
         _skipNotToBOMElements = oOptions.SkipElementsWithBOMExclude
         ' Internal elements are always skipped, whatever SkipInternalElements in the options says.
@@ -109,7 +110,6 @@ Public Class SEModelParser
             _Logger.Info($"Process assemblies direction: bottom up")
         End If
 
-        Call InitClassVariables(tOptions)
 
     End Sub
 

@@ -471,10 +471,11 @@ Public Class SETransferElement
          Dim CustomReader As New CustomPropertyReader With {.Formater = _Formater}
          Dim hasProperty As Boolean = CustomReader.GetDocCustomProperty(SEModelDoc, Field, FieldData)
 
-         ' Only InValue gets the default; OutValue is not set here.
+         ' The default is formatted as a value read would be.
          If Not hasProperty Then
             _Logger.WarnFormat("Property {0} not defined in Custom properties", Field.SourceNameString)
             FieldData.InValue = Field.SourceDefault
+            _Formater.FormatValue(FieldData.InValue, FieldData, Field)
          End If
       End If
    End Sub
