@@ -8,7 +8,7 @@ Imports System.IO
 ''' <summary>
 ''' Placement settings of the dialog, stored as an XML string.
 ''' </summary>
-Friend Class ToolPrivateProperties
+Public Class ToolPrivateProperties
     ''' <summary>
     ''' Same default position that ToolCommands uses when a stored position is invalid.
     ''' </summary>

@@ -14,9 +14,10 @@ namespace VALRETIA.Framework.Config
     /// <summary>
     /// The option blocks of a program, each an object with ToXML and FromXML (ToolsBase.IToolOptions), kept in XML files
     /// under one root element: the private blocks in the user's file, the global blocks in the global preferences file.
-    /// Reading fills the registered objects in place; a block the file does not hold keeps its values. An object without
-    /// ToXML and FromXML is kept as its public read/write properties: the block is named after its class, each property
-    /// is an element (a list holds an element per item, an object its own properties), values in invariant form.
+    /// Reading fills the registered objects in place; a block the file does not hold keeps its values. A tool's property
+    /// object (OptTypePrivate.Private_ToolProperties) has Save and Load instead of ToXML and FromXML; an object with
+    /// neither is kept as its public read/write properties: the block is named after its class, each property an element
+    /// (a list holds an element per item, an object its own properties), values in invariant form.
     /// </summary>
     public class ProgramOptions
     {
@@ -131,13 +132,14 @@ namespace VALRETIA.Framework.Config
             {
                 XElement block = root.DescendantsAndSelf(XDocument.Parse(ToXml(option)).Root.Name).FirstOrDefault();
                 if (block == null) continue;
-                if (option.GetType().GetMethod("FromXML") == null)
+                MethodInfo fromXml = option.GetType().GetMethod("FromXML") ?? option.GetType().GetMethod("Load", new[] { typeof(string) });
+                if (fromXml == null)
                 {
                     FromElement(block, option.GetType(), option);
                     read++;
                     continue;
                 }
-                object loaded = option.GetType().GetMethod("FromXML").Invoke(option, new object[] { block.ToString() });
+                object loaded = fromXml.Invoke(option, new object[] { block.ToString() });
                 foreach (PropertyInfo p in option.GetType().GetProperties().Where(p => p.CanRead && p.CanWrite && p.GetIndexParameters().Length == 0))
                     p.SetValue(option, p.GetValue(loaded));
                 read++;
@@ -147,7 +149,7 @@ namespace VALRETIA.Framework.Config
 
         private static string ToXml(object option)
         {
-            MethodInfo toXml = option.GetType().GetMethod("ToXML");
+            MethodInfo toXml = option.GetType().GetMethod("ToXML") ?? option.GetType().GetMethod("Save", Type.EmptyTypes);
             return toXml != null ? (string)toXml.Invoke(option, null) : ToElement(option.GetType().Name, option).ToString();
         }
 
