@@ -51,6 +51,8 @@ namespace SolidEdgeFramework_VALRETIA
         object SolidEdgeTCE { get; }
         /// <summary>The handle of Solid Edge's main window.</summary>
         int HWnd { get; }
+        /// <summary>The state of the main window (SeWindowState).</summary>
+        int WindowState { get; }
     }
 
     /// <summary>The kind of an add-in command: igCmdDlgBar for a command with its own dialogs.</summary>
@@ -66,10 +68,20 @@ namespace SolidEdgeFramework_VALRETIA
     }
 
     public delegate void ISECommandEvents_TerminateEventHandler();
+    public delegate void ISECommandEvents_ActivateEventHandler();
+    public delegate void ISECommandEvents_DeactivateEventHandler();
+    public delegate void ISECommandEvents_IdleEventHandler(int lCount, out bool pbMore);
+    public delegate void ISECommandEvents_KeyPressEventHandler(ref short KeyAscii);
 
+    /// <summary>A command's events: Activate when it becomes the active command (after Start), Deactivate when another
+    /// command interrupts it, Idle while Solid Edge waits, KeyPress for a key, Terminate when it ends.</summary>
     public interface ISECommandEvents_Event
     {
         event ISECommandEvents_TerminateEventHandler Terminate;
+        event ISECommandEvents_ActivateEventHandler Activate;
+        event ISECommandEvents_DeactivateEventHandler Deactivate;
+        event ISECommandEvents_IdleEventHandler Idle;
+        event ISECommandEvents_KeyPressEventHandler KeyPress;
     }
 
     public interface Command : DISECommand, ISECommandEvents_Event
@@ -111,6 +123,9 @@ namespace SolidEdgeFramework_VALRETIA
     {
         string Name { get; }
     }
+
+    /// <summary>The state of Solid Edge's main window (0: shown normally).</summary>
+    public enum SeWindowState { igWindowMinimized = 1 }
 
     /// <summary>Objects drawn highlighted in the document's windows.</summary>
     public interface HighlightSets
