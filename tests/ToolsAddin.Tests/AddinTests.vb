@@ -16,6 +16,9 @@ Public Class AddinTests
         Assert.Contains("Licences: NoLicense", log)
         Assert.Contains("Found tool CamMod 'CAM Modeler' in VALRETIASEToolCamModeler.dll: index 5", log)
         Assert.Contains("Tool CAM Modeler (CamMod, index 5, v2, 1.0.0.0): initialised True, enabled True, licensed False, 1 commands", log)
+        ' A tool of interface 1 is initialised with the application.
+        Assert.Contains("Found tool ExpERP 'Export ERP' in VALRETIASEToolExpERP.dll: index 12", log)
+        Assert.Contains("Tool Export ERP (ExpERP, index 12, v1, 1.0.0.0): initialised True, enabled True, licensed False, 1 commands", log)
         Assert.Contains("End Setup Environments [14]", log)
         Assert.Contains("Finish AddinOnConnection", log)
         Assert.Equal(vbLf & "SE Tools", host.AddIn.Description)
