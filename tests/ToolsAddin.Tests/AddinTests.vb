@@ -4,6 +4,12 @@ Imports ToolsAddin
 
 ''' <summary>The add-in's jobs, each run through the add-in as the stand-in Solid Edge connects it.</summary>
 Public Class AddinTests
+    Implements IDisposable
+
+    ''' <summary>No setting or setup entry of a test stays behind.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        UseSettings()
+    End Sub
 
     <Fact>
     Public Sub ConnectLogsEachStepAndDisconnectEndsIt()
