@@ -240,6 +240,7 @@ namespace VALRETIA.SETool.GeneralTol {
             this.AutoScroll = true;
             this.ClientSize = new System.Drawing.Size(454, 414);
             this.Controls.Add(this.TableLayoutPanel1);
+            this.KeyPreview = true;
             this.MaximizeBox = false;
             this.MinimizeBox = false;
             this.Name = "FormTolerances";

@@ -154,8 +154,10 @@ namespace GeneralTol.Tests
                 Assert.False(Session.Field<ToolStripMenuItem>(form, "WindowFloat").Checked);
                 Session.Field<ToolStripMenuItem>(form, "WindowFloat").PerformClick();
                 form.Location = new System.Drawing.Point(300, 200);
-                typeof(Control).GetMethod("OnKeyPress", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
-                    .Invoke(form, new object[] { new KeyPressEventArgs('x') });
+                // A typed key as Windows Forms delivers it: WM_CHAR to the focused control's window procedure.
+                Control focused = form.ActiveControl;
+                typeof(Control).GetMethod("WndProc", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                    .Invoke(focused, new object[] { Message.Create(focused.Handle, 0x0102, (IntPtr)'x', IntPtr.Zero) });
                 Assert.Null(s.App.RunningCommand);
                 Assert.Null(Session.Form);
 
