@@ -7,7 +7,7 @@ using Xunit;
 
 namespace CamModeler.Tests
 {
-    /// <summary>The rules the jobs rest on: filters and selection, calculations, saved calculations, file names, dialog places.</summary>
+    /// <summary>The rules the jobs rest on: filters and selection, decimals, calculations, saved calculations, file names, dialog places.</summary>
     public class RuleTests
     {
         private static Qios.DevSuite.Components.QCompositeText ResultFile(MainForm form) =>
@@ -36,6 +36,20 @@ namespace CamModeler.Tests
                 Session.Activate(form, "qRibbonItemSaveModel");
                 string cam = Path.Combine(s.Folder, "Part_CAM_Mean.par");
                 Assert.Equal(new[] { 0.05, 0.025, 0.00805 }, new[] { "A", "B", "D" }.Select(d => Math.Round(Session.Value(cam, d), 9)));
+            }
+        }
+
+        [Fact]
+        public void Decimals_AnAngleRowTakesTheAngleCounts_ALengthRowTheLengthCounts()
+        {
+            using (var s = new Session())
+            {
+                s.Part(Session.Dim("A", 0.05, Session.Tol) + Session.Dim("F", Math.PI / 4, Session.Tol, "Angular"));
+                s.Start();
+                var form = Session.Form<MainForm>();
+                foreach (var (box, decimals) in new[] { ("LinPrec", 3), ("LinTolPrec", 4), ("AngPrec", 1), ("AngTolPrec", 1) })
+                    Session.Field<Qios.DevSuite.Components.Ribbon.QRibbonInputBoxItem>(form, "qRibbonInputBox" + box).InputBox.SelectedIndex = decimals;
+                Assert.Equal(new[] { "A|50.000 mm|0.2000|-0.1000", "F|45.0 °|0.2|-0.1" }, Session.Rows(form).Select(r => string.Join("|", r[0], r[1], r[3], r[4])));
             }
         }
 

@@ -96,24 +96,26 @@ namespace VALRETIA.SETool.CamModeler.CAM
         private void CalculateDisplayValueStrings(CamWorker.EModelGenerateMode genMode, bool isCamModel)
         {
             ICamAction action = _tolElement.CamAction;
+            int decimals = _tolElement.IsAngular ? _displayOptions.AngleDecimalCount : _displayOptions.LengthDecimalCount;
+            int toleranceDecimals = _tolElement.IsAngular ? _displayOptions.AngleToleranceDecimalCount : _displayOptions.LengthToleranceDecimalCount;
 
             if (action.HasNominalValue)
             {
-                _valueDisplay = _tolElement.UnitConverter.ValueToString(_tolElement.Value, _displayOptions.LengthDecimalCount, _displayOptions.ShowUnits);
+                _valueDisplay = _tolElement.UnitConverter.ValueToString(_tolElement.Value, decimals, _displayOptions.ShowUnits);
                 double camValue = _tolElement.UnitConverter.ValueFromMKSValue(action.CamValue);
                 _calculatedValueDisplay = _tolElement.UnitConverter.ValueToString(camValue, action.DecimalsRound, _displayOptions.ShowUnits);
             }
             else
             {
                 double nomValue = _tolElement.UnitConverter.ValueFromMKSValue(action.NominalValue);
-                _valueDisplay = _tolElement.UnitConverter.ValueToString(nomValue, _displayOptions.LengthDecimalCount, _displayOptions.ShowUnits);
+                _valueDisplay = _tolElement.UnitConverter.ValueToString(nomValue, decimals, _displayOptions.ShowUnits);
                 _calculatedValueDisplay = _tolElement.UnitConverter.ValueToString(_tolElement.Value, action.DecimalsRound, _displayOptions.ShowUnits);
             }
 
             if (HasClass || HasTolerance)
             {
-                _upperDisplay = _tolElement.UnitConverter.ValueToString(_tolElement.ToleranceUpper, _displayOptions.LengthToleranceDecimalCount, false);
-                _lowerDisplay = _tolElement.UnitConverter.ValueToString(_tolElement.ToleranceLower, _displayOptions.LengthToleranceDecimalCount, false);
+                _upperDisplay = _tolElement.UnitConverter.ValueToString(_tolElement.ToleranceUpper, toleranceDecimals, false);
+                _lowerDisplay = _tolElement.UnitConverter.ValueToString(_tolElement.ToleranceLower, toleranceDecimals, false);
             }
 
             if (_tolElement.CamAction.HasCamAttribute)
