@@ -1,9 +1,13 @@
-''' <summary>The README's example (section "DimEdit library (005)"), line for line, with its results checked.</summary>
+''' <summary>
+''' The README's example (section "DimEdit library (005)"), line for line, with its results checked; outside the
+''' root namespace, as in a program of one's own with the README's imports (the project's).
+''' </summary>
+Namespace Global.ReadmeExample
 Public Class ExampleTest
 
     <Fact>
     Public Sub ReadmeExample()
-        Dim drawingPath As String = NewDraft("<Dimension Name=""A"" Type=""Linear"" Value=""0.1""><Style Name=""ISO""/></Dimension>").FullName
+        Dim drawingPath As String = VALRETIA.SETool.DimEdit.Tests.NewDraft("<Dimension Name=""A"" Type=""Linear"" Value=""0.1""><Style Name=""ISO""/></Dimension>").FullName
         Dim languagesFolder As String = Path.Combine(Path.GetDirectoryName(GetType(DimEdFunctions).Assembly.Location), "Languages")
 
         ' --- README example ---
@@ -11,14 +15,14 @@ Public Class ExampleTest
         Dim draft As StandInDraftDocument = app.Documents.Open(drawingPath)
         Dim dimension As Dimension = draft.Sheets(0).Dimensions(0)
 
-        VALRETIATool.SEApplication = app
-        VALRETIATool.ToolNls = New NLS("DimEdit", "en-US", languagesFolder)
-        CType(VALRETIATool.ToolOptions.GetPrivateOptionByType(GetType(ToolPrivateProperties)), ToolPrivateProperties).DimCountNumber = 4
+        VALRETIA.SETool.DimEdit.VALRETIATool.SEApplication = app
+        VALRETIA.SETool.DimEdit.VALRETIATool.ToolNls = New NLS("DimEdit", "en-US", languagesFolder)
+        CType(VALRETIA.SETool.DimEdit.VALRETIATool.ToolOptions.GetPrivateOptionByType(GetType(ToolPrivateProperties)), ToolPrivateProperties).DimCountNumber = 4
 
         GenerateCountStrings(4, False)
         Dim multiplied As Boolean = SetDim(EDimFunctions.MultiplyXn, 0, dimension)   ' True: prefix "4 x 25 ( =", suffix ")"
         Dim arcLength As Boolean = SetDim(EDimFunctions.PrefixArcLength, 0, dimension) ' False: not an arc-length dimension
-        Dim tip As String = GetSpecialToolTip(EDimFunctions.MultiplyXn, VALRETIATool.ToolNls) ' "Multiply: 4 x"
+        Dim tip As String = GetSpecialToolTip(EDimFunctions.MultiplyXn, VALRETIA.SETool.DimEdit.VALRETIATool.ToolNls) ' "Multiply: 4 x"
         draft.Save()
         ' --- end of example ---
 
@@ -31,3 +35,4 @@ Public Class ExampleTest
     End Sub
 
 End Class
+End Namespace
