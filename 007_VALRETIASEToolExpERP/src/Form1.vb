@@ -57,15 +57,15 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Also saves the position for closes that do not go through OK or Cancel.
-    ''' </summary>
-    ''' <summary>
     ''' Hiding the form keeps its position, as closing it does.
     ''' </summary>
     Private Sub Form1_VisibleChanged(sender As Object, e As EventArgs)
         If Not Visible Then Form1_FormClosing(sender, Nothing)
     End Sub
 
+    ''' <summary>
+    ''' Also saves the position for closes that do not go through OK or Cancel.
+    ''' </summary>
     Private Sub Form1_FormClosing(sender As System.Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Dim liLeft As Integer = VALRETIATool.MyOptions.PrivateConfig.ToolForm1Left
         Dim liTop As Integer = VALRETIATool.MyOptions.PrivateConfig.ToolForm1Top
