@@ -411,7 +411,14 @@ namespace VALRETIA.SETool.CamModeler
                         if (PartHoles.SetHoleDimension(Action, PartDoc, true))
                         {
                             // Read again the dimension object (may be new created)
-                            Dimension Dim = PartVars.Translate(Action.DimName) as Dimension;
+                            Dimension Dim = null;
+                            try
+                            {
+                                Dim = PartVars.Translate(Action.DimName) as Dimension;
+                            }
+                            catch
+                            {
+                            }
                             if (Dim != null)
                             {
                                 Action.WriteDimensionAttribute(Dim, false);
@@ -486,7 +493,14 @@ namespace VALRETIA.SETool.CamModeler
                     {
                         if (PartHoles.SetHoleDimension(DimInfo.DimCamAction, PartDoc, false))
                         {
-                            dim = PartVars.Translate(DimInfo.DimCamAction.DimName) as Dimension;
+                            dim = null;
+                            try
+                            {
+                                dim = PartVars.Translate(DimInfo.DimCamAction.DimName) as Dimension;
+                            }
+                            catch
+                            {
+                            }
                             if ( dim != null)
                             {
                                 if (ClearAttribute)
