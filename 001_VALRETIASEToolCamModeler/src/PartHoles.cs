@@ -241,6 +241,7 @@ namespace VALRETIA.SETool.CamModeler
 										retList = GetHoleDims(dimDictionay, profileDimensions, udPattern.DisplayName,
 											udPattern.SystemName, holeDiameter, true, defaultCalculationType, modelOptions);
 										found = true;
+										break;
 									}
 								}
 							}
