@@ -163,7 +163,7 @@ namespace VALRETIA.SETool.GeneralTol
                 if (SheetPropertyName != Sheetname)
                 {
                     string PropertyContent = _DocProperties.ReadProperty(SheetPropertyName);
-                    SetAttribute(ATTR_SHEET_NAME, Sheetname);
+                    SetAttribute(actSheet, ATTR_SHEET_NAME, Sheetname);
                     _DocProperties.WriteProperty(Sheetname, PropertyContent);
                 }
             }
