@@ -16,7 +16,7 @@ namespace VALRETIA.SETool.GeneralTol
     [XmlRoot("ToolProperties0")]
     [Category("VALRETIAToolGlobalPreferences")]
     [DisplayName("Preferences GenTol")]
-    internal class ToolGlobalOptions0 : VersionableOptions,
+    public class ToolGlobalOptions0 : VersionableOptions,
                                       IToolOptions<ToolGlobalOptions0>
     {
         private static bool _IsGlobal;
