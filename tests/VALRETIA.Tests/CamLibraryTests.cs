@@ -243,6 +243,9 @@ namespace VALRETIA.Tests
             var model = new ModelOptions { Comment = "first try", SuffixMethod = ToolOptionValues.EFileSuffix.NoSuffix };
             ModelOptions back = model.FromXML(model.ToXML());
             Assert.Equal(("first try", ToolOptionValues.EFileSuffix.NoSuffix), (back.Comment, back.SuffixMethod));
+
+            var columns = new ToolPrivateOptions { ListColumnWidth = new List<int> { 10, 20 } };
+            Assert.Equal(new[] { 10, 20 }, columns.FromXML(columns.ToXML()).ListColumnWidth);
         }
     }
 }

@@ -42,10 +42,19 @@ namespace VALRETIA.SETool.CamModeler
 
         private List<int> _listColumnWidth = new List<int> { 50, 70, 104, 57, 91, 91, 91, 91 };
         [DisplayName("ListColumnWidth"), Category("CamMod")]
+        [XmlIgnore]
         public List<int> ListColumnWidth
         {
             get { return _listColumnWidth; }
             set { _listColumnWidth = value; }
+        }
+
+        [Browsable(false)]
+        [XmlArray("ListColumnWidth")]
+        public int[] ListColumnWidthXml
+        {
+            get { return _listColumnWidth.ToArray(); }
+            set { _listColumnWidth = new List<int>(value); }
         }
 
         [DisplayName("FormFloating"), Category("CamMod")]
