@@ -60,6 +60,10 @@ namespace VALRETIA.SETool.CamModeler
             {
                 try { oHighlight1.Delete(); }
                 catch { }
+
+                ToolBaseFunctions.ReleaseCOM(oHighlight1);
+                oHighlight1 = null;
+                InitHighlight(oAppl);
             }
         }
 
