@@ -123,7 +123,8 @@ namespace VALRETIA.SETool.CamModeler
                 }
                 catch (Exception ex)
                 {
-
+                    System.Windows.Forms.MessageBox.Show(ex.Message, "CAM Modeler", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                    return BehaviorHandler.EStateResult.ESTOP;
                 }
                 Highlight = new SEHighlight();
                 Highlight.InitHighlight(_bHandler.Parent.SEApplication);
