@@ -188,6 +188,9 @@ namespace VALRETIA.SETool.CamModeler
                 StringReader stringReader = new StringReader(serialString);
                 Op = xmlSerializer.Deserialize(stringReader) as ToolPrivateOptions;
                 stringReader.Close();
+                int defaultCount = new ToolPrivateOptions().ListColumnWidth.Count;
+                if (Op != null && Op.ListColumnWidth != null && Op.ListColumnWidth.Count > defaultCount)
+                    Op.ListColumnWidth.RemoveRange(0, defaultCount);
             }
             return Op;
         }
