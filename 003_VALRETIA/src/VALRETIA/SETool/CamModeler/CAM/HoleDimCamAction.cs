@@ -75,7 +75,11 @@ namespace VALRETIA.SETool.CamModeler.CAM
             if (SetHoleDimension(partDoc as SolidEdgePart_VALRETIA.PartDocument, useCAMValue))
             {
                 _logger.InfoFormat("Do set value: {0}={1} m", Name, CamRoundedValue);
-                SEDim = (partDoc.Variables as SolidEdgeFramework_VALRETIA.Variables).Translate(Name) as SolidEdgeFrameworkSupport_VALRETIA.Dimension;
+                try
+                {
+                    SEDim = (partDoc.Variables as SolidEdgeFramework_VALRETIA.Variables).Translate(Name) as SolidEdgeFrameworkSupport_VALRETIA.Dimension;
+                }
+                catch { }
                 if (SEDim != null)
                 {
                     if (useCAMValue)
