@@ -15,7 +15,7 @@ namespace CamModeler.Tests
     public class JobTests
     {
         [Fact]
-        public void Job1_TheAddinsLoaderFindsInitialisesAndReadsTheTool()
+        public void TheAddinsLoaderFindsInitialisesAndReadsTheTool()
         {
             var log = new MemoryAppender();
             log4net.Config.BasicConfigurator.Configure(log);
@@ -35,7 +35,7 @@ namespace CamModeler.Tests
         }
 
         [Fact]
-        public void Job2_StartCommand_MainFormListsEachToleranceWithItsValuesAndTypeIcon()
+        public void StartCommand_MainFormListsEachToleranceWithItsValuesAndTypeIcon()
         {
             using (var s = new Session())
             {
@@ -56,7 +56,7 @@ namespace CamModeler.Tests
         }
 
         [Fact]
-        public void Job2_StartCommand_InfoDialogSummarises_WhenTheOptionIsSetOrNothingIsUsable()
+        public void StartCommand_InfoDialogSummarises_WhenTheOptionIsSetOrNothingIsUsable()
         {
             using (var s = new Session("<ShowInfoForm>true</ShowInfoForm>"))
             {
@@ -81,7 +81,7 @@ namespace CamModeler.Tests
         }
     
         [Fact]
-        public void Job5_SaveModel_EndsTheCommand_AndThePostActionWritesTheCamFileBesideThePart()
+        public void SaveModel_EndsTheCommand_AndThePostActionWritesTheCamFileBesideThePart()
         {
             using (var s = new Session())
             {
@@ -109,7 +109,7 @@ namespace CamModeler.Tests
         }
     
         [Fact]
-        public void Job3_MainForm_FiltersCalculationsDecimalsAndDisplayOptionsChangeTheList_ARowHighlightsItsDimension()
+        public void MainForm_FiltersCalculationsDecimalsAndDisplayOptionsChangeTheList_ARowHighlightsItsDimension()
         {
             using (var s = new Session())
             {
@@ -147,7 +147,7 @@ namespace CamModeler.Tests
         }
     
         [Fact]
-        public void Job4_SaveCalculationsWritesThemIntoThePart_TheNextStartShowsThem_ClearRemovesThem()
+        public void SaveCalculationsWritesThemIntoThePart_TheNextStartShowsThem_ClearRemovesThem()
         {
             using (var s = new Session())
             {
@@ -171,7 +171,7 @@ namespace CamModeler.Tests
         }
 
         [Fact]
-        public void Job6_InPlace_WithTeamcenterLoggedOn_PerformSetsTheCamValues_RestoreTheNominalOnes()
+        public void InPlace_WithTeamcenterLoggedOn_PerformSetsTheCamValues_RestoreTheNominalOnes()
         {
             string workspace = Path.Combine(Path.GetTempPath(), "cammodeler-tests", "Workspace1");
             using (var s = new Session(teamcenter: workspace))
@@ -197,7 +197,7 @@ namespace CamModeler.Tests
         }
 
         [Fact]
-        public void Job7_InfoDialog_GenerateWritesTheCamFile_ShowOpensTheMainForm_AbortChangesNothing()
+        public void InfoDialog_GenerateWritesTheCamFile_ShowOpensTheMainForm_AbortChangesNothing()
         {
             using (var s = new Session("<ShowInfoForm>true</ShowInfoForm>"))
             {
@@ -225,7 +225,7 @@ namespace CamModeler.Tests
         }
 
         [Fact]
-        public void Job8_ANonPartDocumentOrNoDocument_GetTheirMessages()
+        public void ANonPartDocumentOrNoDocument_GetTheirMessages()
         {
             using (var s = new Session())
             {

@@ -9,7 +9,7 @@ Public Class DimEdFunctionsTests
     Private Const Radial As String = "Type='Radial'"
     Private Const Strokes As String = "TerminatorType='Stroke' OriginTerminatorType='Stroke'"
 
-    ' ---- Job 1: SetDim, one test per function group ----
+    ' ---- SetDim, one test per function group ----
 
     <Fact>
     Public Sub SetDim_Arrows()
@@ -277,7 +277,7 @@ Public Class DimEdFunctionsTests
         Assert.False(SetDim(EDimFunctions.NoFunction, 0, hs))
     End Sub
 
-    ' ---- Job 2: GenerateCountStrings ----
+    ' ---- GenerateCountStrings ----
 
     <Fact>
     Public Sub GenerateCountStrings_BuildsTheNxTexts()
@@ -299,7 +299,7 @@ Public Class DimEdFunctionsTests
         End Try
     End Sub
 
-    ' ---- Job 3: GetSpecialToolTip ----
+    ' ---- GetSpecialToolTip ----
 
     <Fact>
     Public Sub GetSpecialToolTip_TextOfTheFunction()

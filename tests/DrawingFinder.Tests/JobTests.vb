@@ -9,7 +9,7 @@ Public Class JobTests
     Private Const DraftEnv As String = "{08244193-b78d-11d2-9216-00c04f79be98}"
 
     <Fact>
-    Public Sub Job1_TheAddinsLoaderFindsAndInitialisesTheTool()
+    Public Sub TheAddinsLoaderFindsAndInitialisesTheTool()
         Dim app As New StandInApplication()
         Dim tools As New SEAddinTools(False) With {.ToolPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Tools")}
         tools.LoadPBUSETools(app, New StandInAddIn(app, Guid.NewGuid()), New VALRETIATools_Licenses(), True, Nothing)
@@ -27,7 +27,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job2_Assembly_ListsItsComponentsToTheLevelChosen_EachWithItsDrafts_OlderDraftsFlagged()
+    Public Sub Assembly_ListsItsComponentsToTheLevelChosen_EachWithItsDrafts_OlderDraftsFlagged()
         Using s As New Session()
             Dim form = s.Start(s.Gearbox())
             Assert.Equal("Drawing Finder", form.Text)
@@ -51,7 +51,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job3_PartAndSheetMetalPart_ListThemselvesWithTheirDrafts()
+    Public Sub PartAndSheetMetalPart_ListThemselvesWithTheirDrafts()
         Using s As New Session()
             s.Gearbox()
             s.Draft("Bought/Cover.dft", "../Lid.psm")
@@ -66,7 +66,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_OpenDrafts_OpensTheCheckedDraftsOnceTheCommandHasEnded()
+    Public Sub OpenDrafts_OpensTheCheckedDraftsOnceTheCommandHasEnded()
         Using s As New Session()
             Dim form = s.Start(s.Gearbox())
             Session.Check(form, 0, 1, 3)
@@ -78,7 +78,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_ShowCheckedOnly_HidesTheOtherComponents_KeepsTheParentsOfTheCheckedOnesShown()
+    Public Sub ShowCheckedOnly_HidesTheOtherComponents_KeepsTheParentsOfTheCheckedOnesShown()
         Using s As New Session()
             Dim form = s.Start(s.Gearbox())
             form.TSComboLevels.SelectedIndex = 3
@@ -93,7 +93,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_FilterByElementType_HidesTheChosenTypes_TheButtonSwitchesTheFilterOff()
+    Public Sub FilterByElementType_HidesTheChosenTypes_TheButtonSwitchesTheFilterOff()
         Using s As New Session()
             Dim form = s.Start(s.Gearbox())
             Assert.Equal({"Hide element types:", "", "Model", "Bought part"}, form.TSBFilter.DropDownItems.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
@@ -106,7 +106,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job5_TeamcenterLoggedIn_DraftsByWhereUsed_LoadDraftsDownloadsThemIntoTheCache()
+    Public Sub TeamcenterLoggedIn_DraftsByWhereUsed_LoadDraftsDownloadsThemIntoTheCache()
         Using s As New Session("Online")
             Dim form = s.Start(Teamcenter(s))
             Assert.Equal("Teamcenter: workspace Cache", form.StatusInfo.Text)
@@ -127,7 +127,7 @@ Public Class JobTests
     <Theory>
     <InlineData("Offline", "Teamcenter offline: the drafts in the cache", "Pin.par|Model|?/?|1||Pin.dft||yes||", False)>
     <InlineData("Concept", "Teamcenter concept: workspace Cache", "Pin.par|Model|?/?|1||||||", True)>
-    Public Sub Job5_TeamcenterOfflineReadsTheCacheOnly_ConceptAsLoggedIn(mode As String, status As String, pinRow As String, canLoad As Boolean)
+    Public Sub TeamcenterOfflineReadsTheCacheOnly_ConceptAsLoggedIn(mode As String, status As String, pinRow As String, canLoad As Boolean)
         Using s As New Session(mode)
             Dim form = s.Start(Teamcenter(s))
             Assert.Equal({status, pinRow}, {form.StatusInfo.Text, Session.Rows(form).Last()})
@@ -136,7 +136,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job5_BuiltInDataManagement_FindsTheDraftsOnTheFileSystem()
+    Public Sub BuiltInDataManagement_FindsTheDraftsOnTheFileSystem()
         Using s As New Session("BuildIn")
             Dim form = s.Start(s.Gearbox())
             Assert.Equal("Built-in data management", form.StatusInfo.Text)
@@ -146,7 +146,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job6_AModelWithoutDraftIsListedAlone_ADraftOrNoDocumentIsNotServed()
+    Public Sub AModelWithoutDraftIsListedAlone_ADraftOrNoDocumentIsNotServed()
         Using s As New Session()
             Dim form = s.Start(s.Doc("Pin.par", "Part"))
             Assert.Equal({"Pin.par|Model|/|0|Available||"}, Session.Rows(form))

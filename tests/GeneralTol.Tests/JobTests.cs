@@ -17,7 +17,7 @@ namespace GeneralTol.Tests
         private const string Prompt = "Click a dimension: left gives it the tolerance, Alt+left removes it, right ends.";
 
         [Fact]
-        public void Job1_TheAddinsLoaderFindsAndInitialisesTheTool_InItsEnvironments()
+        public void TheAddinsLoaderFindsAndInitialisesTheTool_InItsEnvironments()
         {
             var app = new StandInApplication();
             var tools = new SEAddinTools(false) { ToolPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Tools") };
@@ -35,7 +35,7 @@ namespace GeneralTol.Tests
         }
 
         [Fact]
-        public void Job2_StartOnADraft_ShowsTheStandards_TheClassesAsButtons_AndTheTableOfTheChosenClassAndType()
+        public void StartOnADraft_ShowsTheStandards_TheClassesAsButtons_AndTheTableOfTheChosenClassAndType()
         {
             using (var s = new Session())
             {
@@ -58,7 +58,7 @@ namespace GeneralTol.Tests
         }
 
         [Fact]
-        public void Job3_ClickingDimensions_GivesThemTheirTablesDeviation_AltClickRemovesIt_RightClickEnds()
+        public void ClickingDimensions_GivesThemTheirTablesDeviation_AltClickRemovesIt_RightClickEnds()
         {
             using (var s = new Session())
             {
@@ -95,7 +95,7 @@ namespace GeneralTol.Tests
         }
 
         [Fact]
-        public void Job4_OnAPart_ItsHiddenPmiDimensionsAreShownWhileTheCommandRuns_AndGetTheirDeviations()
+        public void OnAPart_ItsHiddenPmiDimensionsAreShownWhileTheCommandRuns_AndGetTheirDeviations()
         {
             using (var s = new Session())
             {
@@ -114,7 +114,7 @@ namespace GeneralTol.Tests
         }
 
         [Fact]
-        public void Job5_SaveWritesTheStandardIntoTheSheet_TheNextStartShowsIt_ClearRemovesIt()
+        public void SaveWritesTheStandardIntoTheSheet_TheNextStartShowsIt_ClearRemovesIt()
         {
             using (var s = new Session())
             {
@@ -143,7 +143,7 @@ namespace GeneralTol.Tests
         }
 
         [Fact]
-        public void Job6_PinAndPlaceAreKept_AKeyPressEndsTheCommand_TerminateToolWritesTheOptions()
+        public void PinAndPlaceAreKept_AKeyPressEndsTheCommand_TerminateToolWritesTheOptions()
         {
             using (var s = new Session())
             {
@@ -174,7 +174,7 @@ namespace GeneralTol.Tests
         }
 
         [Fact]
-        public void Job7_NoTableFiles_TheMessageAndTheCommandEnds()
+        public void NoTableFiles_TheMessageAndTheCommandEnds()
         {
             using (var s = new Session(tables: false))
             {
