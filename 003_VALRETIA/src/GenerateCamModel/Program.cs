@@ -172,7 +172,7 @@ namespace GenerateCamModel
             if (seApp != null)
             {
                 System.Version vnum = new System.Version(seApp.Version);
-                if (vnum.Major <= 224)
+                if (vnum.Major <= VALRETIA.SETool.CamModeler.ToolBase.MY_SE_MAX_VERSION)
                 {
                     result = true;
                 }

@@ -124,7 +124,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
                 if (int.TryParse(attributes.GetAttributeByName(cadObject, ATTR_GEN_MODE), out intValue))
                 {
                     generateModeAtt = (CamWorker.EModelGenerateMode)intValue;
-                    if ((int)generateModeAtt != 0)
+                    if (generateModeAtt != CamWorker.EModelGenerateMode.GenerateUndefined)
                     {
                         modelConfig.GenerateMode = generateModeAtt;
                     }
@@ -134,7 +134,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
                 {
                     if (Enum.IsDefined(typeof(ToolOptionValues.ETypeOfCalculation), intValue))
                     {
-                        if (intValue != 2)
+                        if (intValue != (int)ToolOptionValues.ETypeOfCalculation.meanCalc)
                         {
                             modelConfig.DefaultCalculationType = (ToolOptionValues.ETypeOfCalculation)intValue;
                         }
@@ -159,7 +159,6 @@ namespace VALRETIA.SETool.CamModeler.CAM
                     modelConfig.ProcessSynchDimensions = checkSynch;
                 }
 
-                CultureInfo enUsCulture = CultureInfo.InvariantCulture;
                 DateTime dateTimeValue;
                 if (DateTime.TryParse(attributes.GetAttributeByName(cadObject, ATTR_DATE_CAM_MODEL), out dateTimeValue))
                 {
@@ -174,7 +173,6 @@ namespace VALRETIA.SETool.CamModeler.CAM
             bool isCAM,
             ModelOptions modelConfig)
         {
-            CultureInfo enUsCulture = CultureInfo.InvariantCulture;
             SEAttributes attributes = new SEAttributes();
             attributes.AttributeListName = "PBUCAMAction";
 
@@ -183,7 +181,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
             attributes.SetAttributeByName(
                 cadObject,
                 ATTR_DATE_CAM_MODEL,
-                DateTime.UtcNow.ToString("s", enUsCulture));
+                DateTime.UtcNow.ToString("s", CultureInfo.InvariantCulture));
             attributes.SetAttributeByName(
                 cadObject,
                 ATTR_DEF_CALCULATION,
