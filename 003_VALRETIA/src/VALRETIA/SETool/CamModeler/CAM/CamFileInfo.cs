@@ -85,7 +85,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
             set
             {
                 ToolOptionValues.EFileSuffix sufxIdx = value;
-                string dummysufx = Zusatzinfo(ref sufxIdx, CustSuffix);
+                Zusatzinfo(ref sufxIdx, CustSuffix);
                 _suffixIdx = sufxIdx;
             }
         }

@@ -161,8 +161,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
                     dim.CamAction.OrderNumber = orderNr;
                 }
             }
-            var cnt = ToleranceQuery.GetErrorCount(_allToleranceInfos);
-            ToleranceErrorsFound = cnt > 0;
+            ToleranceErrorsFound = ToleranceQuery.GetErrorCount(_allToleranceInfos) > 0;
             UsableTolerancesCount = ToleranceQuery.GetCamUsableCount(_allToleranceInfos);
         }
 

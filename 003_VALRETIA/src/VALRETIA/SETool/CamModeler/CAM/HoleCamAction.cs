@@ -197,7 +197,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
                 Model theModel = null;
                 if (partModels.Count > 0)
                 {
-                    theModel = (Model)(partModels.Item(1));
+                    theModel = partModels.Item(1);
 
                     if (theModel.Holes == null)
                         return theHole;
@@ -225,7 +225,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
                 Model theModel = null;
                 if (partModels.Count > 0)
                 {
-                    theModel = (Model)(partModels.Item(1));
+                    theModel = partModels.Item(1);
 
                     if (theModel.UserDefinedPatterns == null)
                         return theHole;

@@ -7,22 +7,12 @@ namespace VALRETIA.SETool.CamModeler.CAM
     {
         public static int GetCamEnabledCount(Dictionary<string, ToleranceView> toleranceViews)
         {
-            System.Func<ToleranceView, bool> predicate = (ToleranceView kv) =>
-            {
-                return kv.IsCamUsable;
-            };
-
-            return toleranceViews.Values.Where(predicate).Count();
+            return toleranceViews.Values.Where(tv => tv.IsCamUsable).Count();
         }
 
         public static int GetCamSelectedCount(Dictionary<string, ToleranceView> toleranceViews)
         {
-            System.Func<ToleranceView, bool> predicate = (ToleranceView kv) =>
-            {
-                return kv.IsSelected;
-            };
-
-            return toleranceViews.Values.Where(predicate).Count();
+            return toleranceViews.Values.Where(tv => tv.IsSelected).Count();
         }
 
         public static bool FindIfDifferentCalcTypesExist(Dictionary<string, ToleranceView> toleranceViews)
