@@ -312,14 +312,14 @@ namespace VALRETIA.SETool.CamModeler.CAM
             FixupNameArray = Array.CreateInstance(typeof(string), 0);
             FixupOptionArray = Array.CreateInstance(typeof(string), 0);
             int error = 0;
-            int errocNum = 0;
+            int warningCount = 0;
             CamDoc.MoveToSynchronous(
                 cPart,
                 MoveSelectedCopy,
                 MoveSelectedVars,
                 ref error,
                 ref FixupNameArray,
-                ref errocNum,
+                ref warningCount,
                 ref FixupOptionArray,
                 ref LinTol);
             return error == 0;
