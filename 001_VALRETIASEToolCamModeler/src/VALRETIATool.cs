@@ -136,7 +136,7 @@ namespace VALRETIA.SETool.CamModeler
             }
             else
             {   // check version (for real startup)
-                _CommandsUnlocked = CheckSEVersion(_SEApplication, 224, 224);
+                _CommandsUnlocked = CheckSEVersion(_SEApplication, ToolBase.MY_SE_VERSION, ToolBase.MY_SE_MAX_VERSION);
                 if (_CommandsUnlocked)
                 {
                     _EdgeAppEvents = _SEApplication.ApplicationEvents as ISEApplicationEvents_Event;
@@ -436,11 +436,11 @@ namespace VALRETIA.SETool.CamModeler
 
             if (RC != 0)
             {
-                if (RC == 1)
+                if (RC == (int)ToolBaseFunctions.NLSError.NLS_NOT_FOUND)
                     Msg = "Key: " + Tip + " not found";
-                else if (RC == 2)
+                else if (RC == (int)ToolBaseFunctions.NLSError.NLS_SUBTITUDE_ERROR)
                     Msg = "Substitute error: " + Tip;
-                else if (RC == 3)
+                else if (RC == (int)ToolBaseFunctions.NLSError.NLS_VALUE_ERROR)
                     Msg = "Value error: " + Tip;
 
                 MessageBox.Show(Msg, "CamMod_2", MessageBoxButtons.OK, MessageBoxIcon.Warning);

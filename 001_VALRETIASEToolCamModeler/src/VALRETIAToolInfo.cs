@@ -53,7 +53,7 @@ namespace VALRETIA.SETool.CamModeler
 
         public int GetToolIndex()
         {
-            return 5;
+            return ToolBase.MY_TOOL_INDEX;
         }
 
         public string GetToolKey()
@@ -63,7 +63,7 @@ namespace VALRETIA.SETool.CamModeler
 
         public int GetToolSEVersion()
         {
-            return 224;
+            return ToolBase.MY_SE_VERSION;
         }
 
         #endregion
@@ -123,11 +123,11 @@ namespace VALRETIA.SETool.CamModeler
 
             if (RC != 0)
             {
-                if (RC == 1)
+                if (RC == (int)ToolBaseFunctions.NLSError.NLS_NOT_FOUND)
                     Msg = "Key: " + Tip + " not found";
-                else if (RC == 2)
+                else if (RC == (int)ToolBaseFunctions.NLSError.NLS_SUBTITUDE_ERROR)
                     Msg = "Substitute error: " + Tip;
-                else if (RC == 3)
+                else if (RC == (int)ToolBaseFunctions.NLSError.NLS_VALUE_ERROR)
                     Msg = "Value error: " + Tip;
 
                 MessageBox.Show(Msg, "CAM Modeler", MessageBoxButtons.OK, MessageBoxIcon.Warning);

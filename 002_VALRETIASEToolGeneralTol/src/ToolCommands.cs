@@ -107,13 +107,13 @@ namespace VALRETIA.SETool.GeneralTol
 			{
 				switch (RC)
 				{
-					case 1:
+					case (int)ToolBaseFunctions.NLSError.NLS_NOT_FOUND:
 						s = "Key: " + Tip + " not found";
 						break;
-					case 2:
+					case (int)ToolBaseFunctions.NLSError.NLS_SUBTITUDE_ERROR:
 						s = "Substitute error: " + Tip;
 						break;
-					case 3:
+					case (int)ToolBaseFunctions.NLSError.NLS_VALUE_ERROR:
 						s = "Value error: " + Tip;
 						break;
 				}

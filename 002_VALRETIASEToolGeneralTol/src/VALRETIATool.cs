@@ -156,7 +156,7 @@ namespace VALRETIA.SETool.GeneralTol
             if (SEAddin == null && SEAppl == null)
                 _CommandsUnlocked = true;
             else
-                _CommandsUnlocked = CheckSEVersion(_SEApplication, 224, 224);
+                _CommandsUnlocked = CheckSEVersion(_SEApplication, ToolBase.MY_SE_VERSION, ToolBase.MY_SE_MAX_VERSION);
 
             if (_Nls == null)
                 _Nls = new VALRETIA.Framework.Text.NLS();
@@ -454,11 +454,11 @@ namespace VALRETIA.SETool.GeneralTol
             string t = "";
             if (RC != 0)
             {
-                if (RC == 1)
+                if (RC == (int)ToolBaseFunctions.NLSError.NLS_NOT_FOUND)
                     t = "Key: " + Tip + " not found";
-                else if (RC == 2)
+                else if (RC == (int)ToolBaseFunctions.NLSError.NLS_SUBTITUDE_ERROR)
                     t = "Substitute error: " + Tip;
-                else if (RC == 3)
+                else if (RC == (int)ToolBaseFunctions.NLSError.NLS_VALUE_ERROR)
                     t = "Value error: " + Tip;
                 MessageBox.Show(t, "GenTol", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                 FoundError = true;

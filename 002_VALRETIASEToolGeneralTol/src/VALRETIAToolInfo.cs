@@ -139,11 +139,11 @@ namespace VALRETIA.SETool.GeneralTol
             string sError = "";
             if (RC != 0)
             {
-                if (RC == 1)
+                if (RC == (int)ToolBaseFunctions.NLSError.NLS_NOT_FOUND)
                     sError = "Key: " + Tip + " not found";
-                else if (RC == 2)
+                else if (RC == (int)ToolBaseFunctions.NLSError.NLS_SUBTITUDE_ERROR)
                     sError = "Substitute error: " + Tip;
-                else if (RC == 3)
+                else if (RC == (int)ToolBaseFunctions.NLSError.NLS_VALUE_ERROR)
                     sError = "Value error: " + Tip;
                 MessageBox.Show(sError, ToolBase.MY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 FoundError = true;

@@ -186,7 +186,7 @@ namespace VALRETIA.SETool.CamModeler
             {
                 listViewItem.ForeColor = Color.OrangeRed;
                 listViewItem.Font = new Font(listViewItem.Font, FontStyle.Underline);
-                listViewItem.SubItems[0].Text = "E";
+                listViewItem.SubItems[LIST_COL_IMAGE].Text = "E";
                 return;
             }
 
@@ -240,7 +240,7 @@ namespace VALRETIA.SETool.CamModeler
                     
                     if (!tolView.HasNominalValue)
                     {
-                        listViewItem.SubItems[0].Text = tolView.LineTag;
+                        listViewItem.SubItems[LIST_COL_IMAGE].Text = tolView.LineTag;
                         listViewItem.ForeColor = CamDimensionColor;
                     }
                 }
@@ -261,7 +261,7 @@ namespace VALRETIA.SETool.CamModeler
                     {
                         if (tolView.HasNominalValue)
                         {
-                            listViewItem.SubItems[0].Text = tolView.LineTag;
+                            listViewItem.SubItems[LIST_COL_IMAGE].Text = tolView.LineTag;
                             listViewItem.ForeColor = CamActionColor;
                         }
                     }

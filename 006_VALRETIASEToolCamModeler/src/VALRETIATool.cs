@@ -473,13 +473,13 @@ namespace VALRETIA.SETool.CamModeler
             {
                 switch (RC)
                 {
-                    case 1:
+                    case (int)ToolBaseFunctions.NLSError.NLS_NOT_FOUND:
                         ErrorMsg = "Key: " + Tip + " not found";
                         break;
-                    case 2:
+                    case (int)ToolBaseFunctions.NLSError.NLS_SUBTITUDE_ERROR:
                         ErrorMsg = "Substitute error: " + Tip;
                         break;
-                    case 3:
+                    case (int)ToolBaseFunctions.NLSError.NLS_VALUE_ERROR:
                         ErrorMsg = "Value error: " + Tip;
                         break;
                 }

@@ -104,7 +104,7 @@ namespace VALRETIA.SETool.CamModeler
         /// <returns></returns>
         public int GetToolIndex()
         {
-            return 5;
+            return ToolBase.MY_TOOL_INDEX;
         }
 
         /// <summary>
@@ -113,7 +113,7 @@ namespace VALRETIA.SETool.CamModeler
         /// <returns></returns>
         public int GetToolSEVersion()
         {
-            return 224;
+            return ToolBase.MY_SE_VERSION;
         }
         #endregion
 
