@@ -477,37 +477,37 @@ namespace VALRETIA.SETool.CamModeler
 
     private void qRibbonInputBoxLinPrec_InputBox_SelectedIndexChanged(object sender, System.EventArgs e)
     {
-      opts.PrivateConfig.LengthDecimalCount = (int)this.qRibbonInputBoxLinPrec.InputBox.SelectedIndex;
+      opts.PrivateConfig.LengthDecimalCount = this.qRibbonInputBoxLinPrec.InputBox.SelectedIndex;
       FillListView(false);
     }
 
     private void qRibbonInputBoxLinTolPrec_InputBox_SelectedIndexChanged(object sender, System.EventArgs e)
     {
-      opts.PrivateConfig.LengthToleranceDecimalCount = (int)this.qRibbonInputBoxLinTolPrec.InputBox.SelectedIndex;
+      opts.PrivateConfig.LengthToleranceDecimalCount = this.qRibbonInputBoxLinTolPrec.InputBox.SelectedIndex;
       FillListView(false);
     }
 
     private void qRibbonInputBoxAngPrec_InputBox_SelectedIndexChanged(object sender, System.EventArgs e)
     {
-      opts.PrivateConfig.AngleDecimalCount = (int)this.qRibbonInputBoxAngPrec.InputBox.SelectedIndex;
+      opts.PrivateConfig.AngleDecimalCount = this.qRibbonInputBoxAngPrec.InputBox.SelectedIndex;
       FillListView(false);
     }
 
     private void qRibbonInputBoxAngTolPrec_InputBox_SelectedIndexChanged(object sender, System.EventArgs e)
     {
-      opts.PrivateConfig.AngleToleranceDecimalCount = (int)this.qRibbonInputBoxAngTolPrec.InputBox.SelectedIndex;
+      opts.PrivateConfig.AngleToleranceDecimalCount = this.qRibbonInputBoxAngTolPrec.InputBox.SelectedIndex;
       FillListView(false);
     }
 
     private void qRibbonInputBoxOutLinPrec_InputBox_SelectedIndexChanged(object sender, System.EventArgs e)
     {
-      opts.ModelConfig.RoundLinToDecimals = (int)this.qRibbonInputBoxOutLinPrec.InputBox.SelectedIndex;
+      opts.ModelConfig.RoundLinToDecimals = this.qRibbonInputBoxOutLinPrec.InputBox.SelectedIndex;
       FillListView(false);
     }
 
     private void qRibbonInputBoxOutAngPrec_InputBox_SelectedIndexChanged(object sender, System.EventArgs e)
     {
-      opts.ModelConfig.RoundAngToDecimals = (int)this.qRibbonInputBoxOutAngPrec.InputBox.SelectedIndex;
+      opts.ModelConfig.RoundAngToDecimals = this.qRibbonInputBoxOutAngPrec.InputBox.SelectedIndex;
       FillListView(false);
     }
 
