@@ -314,7 +314,7 @@ namespace VALRETIA.SETool.CamModeler
                     bool forceDriving = false;
                     if (ModelConfig.GenerateMode == EModelGenerateMode.GenerateFromPartCopy)
                     {
-                        ModeModelToSync(oNewDoc);
+                        MoveModelToSync(oNewDoc);
                         forceDriving = true;
                     }
                     if (this.SetCamDimensions(oNewDoc, this.RemoveAllFormulas, true, true, forceDriving))
@@ -340,7 +340,7 @@ namespace VALRETIA.SETool.CamModeler
             }
             return true;
         }
-        private bool ModeModelToSync(PartDocument CamDoc)
+        private bool MoveModelToSync(PartDocument CamDoc)
         {
             CopiedPart doc_copiedpart = (CopiedPart)CamDoc.Models.Item(1).Features.Item(1);
             if (doc_copiedpart != null && doc_copiedpart.ModelingModeType == ModelingModeConstants.seModelingModeOrdered)
@@ -350,8 +350,8 @@ namespace VALRETIA.SETool.CamModeler
                 bool bIgnoreReferenceCheck = true;
                 System.Array RelationIDs = null;
                 System.Array RelationDescs = null;
-                RelationIDs = (System.Array)System.Array.CreateInstance(typeof(string), 0);
-                RelationDescs = (System.Array)System.Array.CreateInstance(typeof(string), 0);
+                RelationIDs = System.Array.CreateInstance(typeof(string), 0);
+                RelationDescs = System.Array.CreateInstance(typeof(string), 0);
                 int DegreesOfFreedom = 0, status = 0;
                 CamDoc.MoveToSynchronous(doc_copiedpart, bIgnoreDegreesOfFreedomCheck, bIgnoreReferenceCheck, ref status, ref RelationIDs, ref DegreesOfFreedom, ref RelationDescs, ref dofLinear);
                 return (status == 0);

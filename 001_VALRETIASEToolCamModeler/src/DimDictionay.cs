@@ -165,9 +165,9 @@ namespace VALRETIA.SETool.CamModeler
                 if (this.ProcessHoles)
                 {
                     this.HoleDimList = PartHoles.GetHoleDimensions(this, PartDoc, this.ModelOptions.DefaultCalculationType, this.ModelOptions);
-                    foreach (var mblTolInfo in this.HoleDimList)
+                    foreach (var holeDimInfo in this.HoleDimList)
                     {
-                        this.Add(mblTolInfo.DimInfo.SystemName, mblTolInfo);
+                        this.Add(holeDimInfo.DimInfo.SystemName, holeDimInfo);
                     }
                 }
 

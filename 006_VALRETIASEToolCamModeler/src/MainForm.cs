@@ -1255,7 +1255,7 @@ namespace VALRETIA.SETool.CamModeler
         /// <summary>
         /// Sets the ribbon enablement.
         /// </summary>
-        private void SetRibbonEnablement(CamWorker.EModelGenerateMode xGenMode, CamWorker camWorker)
+        private void SetRibbonEnablement(CamWorker.EModelGenerateMode GenMode, CamWorker camWorker)
         {
             this.qRibbonPageHome.Enabled = true;
             this.qRibbonPageSave.Enabled = true;
