@@ -116,7 +116,7 @@ Public Class PhysicalProperties
 
         '// If the properties status doesn't equal one (igPhysicalPropertiesModelBased)
         '// then set the mass, volume and area to zero
-        If lStatus <> 1 Then
+        If lStatus <> PhysicalPropertiesStatusConstants.igPhysicalPropertiesModelBased Then
             dMass = 0.0
             dVolume = 0.0
             dSurface = 0.0

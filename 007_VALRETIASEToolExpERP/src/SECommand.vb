@@ -83,7 +83,7 @@ Partial Friend Class SECommand
             If (_TCommandInfo.HasDialog) Then
                 ' Command defines a dialog
                 ' Register tool command
-                _SECommand = VALRETIATool.SEApplication.CreateCommand(CType(SolidEdgeFramework_VALRETIA.CmdType.igCmdDlgBar, SolidEdgeFramework_VALRETIA.CmdType))
+                _SECommand = VALRETIATool.SEApplication.CreateCommand(SolidEdgeFramework_VALRETIA.CmdType.igCmdDlgBar)
 
                 AddAllHandlers(TCommandInfo.HasDialog, _TCommandInfo.DoMouseEvents, _TCommandInfo.DoKeyboardEvents)
 
@@ -91,14 +91,14 @@ Partial Friend Class SECommand
 
             ElseIf _TCommandInfo.RunAndTerminate Then      ' Just use a command Id. No dialog.
                 ' Registerand run tool command
-                _SECommand = VALRETIATool.SEApplication.CreateCommand(CType(SolidEdgeFramework_VALRETIA.CmdType.igCmd, SolidEdgeFramework_VALRETIA.CmdType))
+                _SECommand = VALRETIATool.SEApplication.CreateCommand(SolidEdgeFramework_VALRETIA.CmdType.igCmd)
 
                 AddAllHandlers(TCommandInfo.HasDialog, _TCommandInfo.DoMouseEvents, _TCommandInfo.DoKeyboardEvents)
                 CType(_SECommand, SolidEdgeFramework_VALRETIA.DISECommand).Start()
 
             Else    ' Can stay active
                 ' Register tool command
-                _SECommand = VALRETIATool.SEApplication.CreateCommand(CType(SolidEdgeFramework_VALRETIA.CmdType.igCmdDlgBar, SolidEdgeFramework_VALRETIA.CmdType))
+                _SECommand = VALRETIATool.SEApplication.CreateCommand(SolidEdgeFramework_VALRETIA.CmdType.igCmdDlgBar)
 
                 AddAllHandlers(TCommandInfo.HasDialog, _TCommandInfo.DoMouseEvents, _TCommandInfo.DoKeyboardEvents)
 

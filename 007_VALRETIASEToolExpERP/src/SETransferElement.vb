@@ -100,7 +100,7 @@ Public Class SETransferElement
          Else
             ' Undefined is the first enum member with value 0, so elements with no document or an
             ' unsupported document type are skipped here and their ID stays unset.
-            If _ModelType <> 0 Then
+            If _ModelType <> ESEModelType.Undefined Then
                Try
                   GetElementID(TOptions)
                Catch ex As Exception

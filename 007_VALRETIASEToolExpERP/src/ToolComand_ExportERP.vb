@@ -103,7 +103,7 @@ Friend Class ToolComand_ExportERP
 
         TheTransfer.TopElement = New SETransferElement(TopElementInfo, TheTransfer.TConfig, oSEFormatter)
 
-        If CType(TheTransfer.TopElement, SETransferElement).ModelType = 0 Then
+        If CType(TheTransfer.TopElement, SETransferElement).ModelType = SETransferElement.ESEModelType.Undefined Then
             MsgBox(VALRETIATool.MyNls.GetNLString("Output.ParserUndefinedTopElement", TheTransfer.ErrText))
             _logger.Error(VALRETIATool.MyNls.GetNLString("Output.ParserUndefinedTopElement", TheTransfer.ErrText))
         Else

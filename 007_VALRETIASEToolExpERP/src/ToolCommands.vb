@@ -355,8 +355,8 @@ Friend Class ToolCommands
             ' position of exactly (0, 0) is also replaced by the default (10, 120), the same
             ' values as FORM_DEF_X/FORM_DEF_Y.
             If FrmLeft = 0 And FrmTop = 0 Then
-                FrmLeft = 10
-                FrmTop = 120
+                FrmLeft = ToolPrivateProperties.FORM_DEF_X
+                FrmTop = ToolPrivateProperties.FORM_DEF_Y
             End If
             ThisForm.Top = FrmTop
             ThisForm.Left = FrmLeft
@@ -374,8 +374,8 @@ Friend Class ToolCommands
                 If Not Change Then
                     GetFormAppPosition(SEAppl, FrmLeft, FrmTop)
                     If FrmLeft = 0 And FrmTop = 0 Then
-                        FrmLeft = 10
-                        FrmTop = 120
+                        FrmLeft = ToolPrivateProperties.FORM_DEF_X
+                        FrmTop = ToolPrivateProperties.FORM_DEF_Y
                     End If
                 End If
                 ThisForm.Top = FrmTop
@@ -389,8 +389,8 @@ Friend Class ToolCommands
                     Dim newLeft As Integer = FrmLeft + LeftDelta
                     GetFormAppPosition(SEAppl, newLeft, newTop)
                     If newLeft = 0 And newTop = 0 Then
-                        newLeft = 10
-                        newTop = 120
+                        newLeft = ToolPrivateProperties.FORM_DEF_X
+                        newTop = ToolPrivateProperties.FORM_DEF_Y
                     End If
                     ThisForm.Top = newTop
                     ThisForm.Left = newLeft

@@ -90,7 +90,7 @@ Public Class VALRETIATool
             ' unlocked.
             _CommandsUnlocked = True
         Else
-            _CommandsUnlocked = CheckSEVersion(_SEApplication, 224)
+            _CommandsUnlocked = CheckSEVersion(_SEApplication, MY_SE_VERSION)
         End If
 
         ' NLS singleton is passed to every other basic module for multi language support
@@ -173,7 +173,7 @@ Public Class VALRETIATool
         If _Commands Is Nothing Then
             ' Reports one command even without a command list, matching the single command
             ' InitCommandList builds.
-            Return 1
+            Return MY_TOOL_COMMAND_COUNT
         Else
             Return _Commands.CommandInfos.Count
         End If
@@ -264,7 +264,7 @@ Public Class VALRETIATool
 
             ' Only index 0 exists. Negative indexes reach ToolCommands.StartCommand, which rejects
             ' them with a message.
-            If CmdIndex < 1 Then
+            If CmdIndex < MY_TOOL_COMMAND_COUNT Then
 
                 If SEDocument Is Nothing Then
                     MsgBox("Keine Referenz auf SE Dokument")

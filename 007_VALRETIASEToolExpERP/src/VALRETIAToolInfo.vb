@@ -41,7 +41,7 @@ Public Class VALRETIAToolInfo
     End Function
 
     Public Function GetToolIndex() As Integer Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.GetToolIndex
-      Return 12
+      Return MY_TOOL_INDEX
     End Function
 
     Public Function GetToolKey() As String Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.GetToolKey
@@ -49,7 +49,7 @@ Public Class VALRETIAToolInfo
     End Function
 
     Public Function GetToolSEVersion() As Integer Implements Global.VALRETIATool.VALRETIAToolInterfaces1.IPBUToolInfo.GetToolSEVersion
-        Return 224
+        Return MY_SE_VERSION
     End Function
 
     ' private functions

@@ -451,7 +451,7 @@ Public Class VALRETIAAddin
     Private Sub LoadEmbeddedConfig(ByVal assemblyNamespace As String, ByVal configFileName As String, ByVal asm As Reflection.Assembly)
         ' The resource name is the namespace, a dot and the file name, e.g.
         ' "<namespace>.log4netConfig.xml".
-        Dim strm As System.IO.Stream = asm.GetManifestResourceStream(Convert.ToString(assemblyNamespace & Convert.ToString(".")) & configFileName)
+        Dim strm As System.IO.Stream = asm.GetManifestResourceStream(assemblyNamespace & "." & configFileName)
         XmlConfigurator.Configure(strm)
         strm.Close()
 
