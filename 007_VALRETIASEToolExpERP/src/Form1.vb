@@ -40,10 +40,10 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
-        Dim tliEnvID As Integer
-        Me.Text = VALRETIATool.MyNls.GetNLString("Cmd1.CmdText", tliEnvID)
-        ' A positive tliEnvID from the lookup replaces the text with a fixed title.
-        If tliEnvID > 0 Then Me.Text = "Export ERP"
+        Dim nlsError As Integer
+        Me.Text = VALRETIATool.MyNls.GetNLString("Cmd1.CmdText", nlsError)
+        ' A positive nlsError from the lookup replaces the text with a fixed title.
+        If nlsError > 0 Then Me.Text = "Export ERP"
         InitForm()
         Dim liLeft As Integer = VALRETIATool.MyOptions.PrivateConfig.ToolForm1Left
         Dim liTop As Integer = VALRETIATool.MyOptions.PrivateConfig.ToolForm1Top
@@ -74,9 +74,9 @@ Public Class Form1
         VALRETIATool.MyOptions.PrivateConfig.ToolForm1Top = liTop
     End Sub
     Private Sub InitForm()
-        Dim tliEnvID As Integer
-        BtnOK.Text = VALRETIATool.MyNls.GetNLString("Form1.ButtonOK", tliEnvID)
-        BtnCancel.Text = VALRETIATool.MyNls.GetNLString("Form1.ButtonAbort", tliEnvID)
+        Dim nlsError As Integer
+        BtnOK.Text = VALRETIATool.MyNls.GetNLString("Form1.ButtonOK", nlsError)
+        BtnCancel.Text = VALRETIATool.MyNls.GetNLString("Form1.ButtonAbort", nlsError)
     End Sub
 
     Private Sub FillFormInfo()

@@ -89,7 +89,7 @@ Public Class OutputFormatter
 
     Public Function WriteNodes(ByVal transOptions As ITransferOptions,
                                ByVal inParser As ITransferInputParser) As Boolean Implements ITransferOutputFormatter.WriteNodes
-        Dim overallFail As Boolean = False
+        Dim overallSuccess As Boolean = False
         ' Node output is off, so no node files were registered and there is nothing to write.
         If _DoNodeOutput = False Then
             Return True
@@ -102,9 +102,9 @@ Public Class OutputFormatter
             ' AddOneNodesFile.
             Dim file As TargetFile = _OutFiles.GetFile(inParser.TopElement.ID)
             If _OutOptions.OutputGeneralMode = ITransferOutputOptions.EOutputMode.AllInOneFile Then
-                overallFail = file.WriteLine(_OutOptions.NodeSectionName, False)
+                overallSuccess = file.WriteLine(_OutOptions.NodeSectionName, False)
             End If
-            overallFail = file.WriteLine(GetDataHeader(_OutOptions.EnableNodeHeader, transOptions.ElementFields, _OutOptions.NodeFieldSeparator), True)
+            overallSuccess = file.WriteLine(GetDataHeader(_OutOptions.EnableNodeHeader, transOptions.ElementFields, _OutOptions.NodeFieldSeparator), True)
             For Each Element As ITransferOptions.TransferElement In inParser.ElementList
                 allFields = inParser.ReadInputNodeValuesForItem(Element)
                 If _OutOptions.OneFieldPerLine Then
@@ -113,17 +113,17 @@ Public Class OutputFormatter
                     ' The loop variable is unused. The loop only runs GetNextDataLine once per
                     ' configured field, which advances the cursor one field at a time.
                     For Each field As ITransferOptions.TransferField In inParser.TConfig.ElementFields
-                        overallFail = file.WriteLine(GetNextDataLine(inParser.TConfig.ElementFields, allFields, _OutOptions.EnableFieldTitles, _OutOptions.NodeTitleSeparator), True)
+                        overallSuccess = file.WriteLine(GetNextDataLine(inParser.TConfig.ElementFields, allFields, _OutOptions.EnableFieldTitles, _OutOptions.NodeTitleSeparator), True)
                         ' The variable holds the WriteLine result, so writing continues only while
                         ' WriteLine returns True.
-                        If Not overallFail Then
+                        If Not overallSuccess Then
                             Exit For
                         End If
                     Next
                 Else
-                    overallFail = file.WriteLine(GetDataInOneLine(inParser.TConfig.ElementFields, allFields, _OutOptions.NodeFieldSeparator), True)
+                    overallSuccess = file.WriteLine(GetDataInOneLine(inParser.TConfig.ElementFields, allFields, _OutOptions.NodeFieldSeparator), True)
                 End If
-                If Not overallFail Then
+                If Not overallSuccess Then
                     Exit For
                 End If
 
@@ -135,20 +135,20 @@ Public Class OutputFormatter
             For Each Element As ITransferOptions.TransferElement In inParser.ElementList
                 ' Keyed by Element.Key, matching AddIndividualNodeFiles.
                 Dim file As TargetFile = _OutFiles.GetFile(Element.Key)
-                overallFail = file.WriteLine(GetDataHeader(_OutOptions.EnableNodeHeader, transOptions.ElementFields, _OutOptions.NodeFieldSeparator), True)
+                overallSuccess = file.WriteLine(GetDataHeader(_OutOptions.EnableNodeHeader, transOptions.ElementFields, _OutOptions.NodeFieldSeparator), True)
                 allFields = inParser.ReadInputNodeValuesForItem(Element)
                 If _OutOptions.OneFieldPerLine Then
                     _LineCount = 0
                     For Each field As ITransferOptions.TransferField In inParser.TConfig.ElementFields
-                        overallFail = file.WriteLine(GetNextDataLine(inParser.TConfig.ElementFields, allFields, _OutOptions.EnableFieldTitles, _OutOptions.NodeTitleSeparator), True)
-                        If Not overallFail Then
+                        overallSuccess = file.WriteLine(GetNextDataLine(inParser.TConfig.ElementFields, allFields, _OutOptions.EnableFieldTitles, _OutOptions.NodeTitleSeparator), True)
+                        If Not overallSuccess Then
                             Exit For
                         End If
                     Next
                 Else
-                    overallFail = file.WriteLine(GetDataInOneLine(inParser.TConfig.ElementFields, allFields, _OutOptions.NodeFieldSeparator), True)
+                    overallSuccess = file.WriteLine(GetDataInOneLine(inParser.TConfig.ElementFields, allFields, _OutOptions.NodeFieldSeparator), True)
                 End If
-                If Not overallFail Then
+                If Not overallSuccess Then
                     Exit For
                 End If
 
@@ -159,7 +159,7 @@ Public Class OutputFormatter
             Throw New NotImplementedException("write Nodes")
         End If
 
-        Return overallFail And inParser.ErrText = ""
+        Return overallSuccess And inParser.ErrText = ""
     End Function
 
 #End Region
@@ -203,7 +203,7 @@ Public Class OutputFormatter
                 Return True
             End If
             ' Without bottom-up order the top element's BOM comes before the assembly BOMs. With
-            ' it, the top BOM comes last (see 196). Either way it is written only when node output
+            ' it, the top BOM comes last (see the DoBOMBottomUp block below). Either way it is written only when node output
             ' is off.
             If _OutOptions.DoBOMBottomUp = False AndAlso _DoNodeOutput = False Then
                 bomDataList = inParser.ReadInputBomValuesForTopElement(inParser.TopElement)

@@ -521,10 +521,9 @@ Public Class SEModelParser
 
 
     Public Function ReadInputItems() As Boolean Implements VALRETIA.Framework.Interfaces.ITransferInputParser.ReadInputItems
-        ' This flag is inverted: True means a failure was found, and the function returns Not
-        ' success. Invalid document infos and elements with an ErrorText set it. Elements with
-        ' only a WarningText (ID clashes) do not.
-        Dim success As Boolean = False
+        ' True means a failure was found, and the function returns Not errorFound. Invalid document
+        ' infos and elements with an ErrorText set it. Elements with only a WarningText (ID clashes) do not.
+        Dim errorFound As Boolean = False
         'option none, Part, assembly
 
         Try
@@ -554,7 +553,7 @@ Public Class SEModelParser
                     ' keeps only the last such document and is replaced below if ID problems are
                     ' found.
                     If docInfo.IsValid = False Then
-                        success = True
+                        errorFound = True
                         ErrText = docInfo.FileKey & vbNewLine & docInfo.OccError
                         _Logger.ErrorFormat("Level: {0} : {1}, Error: {2} ", docInfo.AsmLevelFirstFound.ToString, docInfo.FullFileName, docInfo.OccError)
                     End If
@@ -592,9 +591,9 @@ Public Class SEModelParser
                     ErrText = GetLocalString("Parse.InvalidElementsFound", "Found documents with invalid ID.")
                     Dim currentLine As Integer = 0
                     For Each sElement In _FailedNodeElements
-                        ' Lists at most 10 messages in ErrText. success becomes True only for
+                        ' Lists at most 10 messages in ErrText. errorFound becomes True only for
                         ' elements with an ErrorText.
-                        AddToErrorText(sElement, 10, ErrText, currentLine, success)
+                        AddToErrorText(sElement, 10, ErrText, currentLine, errorFound)
                     Next
                 End If
                 ' recursive unique assembly list
@@ -623,7 +622,7 @@ Public Class SEModelParser
         End Try
 
 
-        Return Not success
+        Return Not errorFound
 
     End Function
 

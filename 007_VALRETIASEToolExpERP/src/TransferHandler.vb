@@ -21,8 +21,8 @@ Public Class TransferHandler
                                ByVal Formatter As ITransferOutputFormatter) As Boolean
 
         Dim result As Boolean = False
-        Dim ShowError As Boolean = False
-        Dim ProcError As Boolean = False
+        Dim bomWritten As Boolean = False
+        Dim nodesWritten As Boolean = False
 
         logger.Info("Start Transfer")
 
@@ -40,17 +40,17 @@ Public Class TransferHandler
                 ' initialization OK
                 logger.Debug("Output information ready, write output file(s)")
                 ' True means the node files were written. BOM output depends on it.
-                ProcError = _OutFomatter.WriteNodes(_InParser.TConfig, _InParser)
-                If ProcError Then
+                nodesWritten = _OutFomatter.WriteNodes(_InParser.TConfig, _InParser)
+                If nodesWritten Then
                     logger.Debug("Write data to node file(s) ready.")
                 Else
                     logger.Error("Error generate node file(s).")
                     logger.Error(_OutFomatter.ErrText)
                 End If
 
-                If ProcError Then
-                    ShowError = _OutFomatter.WriteBom(_InParser.TConfig, _InParser)
-                    If ShowError Then
+                If nodesWritten Then
+                    bomWritten = _OutFomatter.WriteBom(_InParser.TConfig, _InParser)
+                    If bomWritten Then
                         logger.Debug("Write data to BOM file(s) ready.")
                     Else
                         logger.Error("Error generate BOM file(s).")
@@ -59,7 +59,7 @@ Public Class TransferHandler
                 End If
                 ' Finalization runs only when both node and BOM output succeeded. In every other
                 ' case the result stays False.
-                If (ProcError And ShowError) Then
+                If (nodesWritten And bomWritten) Then
                     result = _OutFomatter.FinalizeOuput()
                 End If
             Else

@@ -852,7 +852,7 @@ Public Class OccurrenceDocumentInfo
     ''' body overrides whose file name cannot be read.
     ''' </summary>
     Public Shared Function GetFullFileName(ByVal Occ As Occurrence, ByVal seVersion As Integer, ByRef Name As String) As String
-        Dim fullFileName1 As String = ""
+        Dim fullFileName As String = ""
         Name = ""
 
         If seVersion >= 221 Then
@@ -866,10 +866,10 @@ Public Class OccurrenceDocumentInfo
             If Name = "" AndAlso Occ.HasBodyOverride Then
 
                 Try
-                    fullFileName1 = Occ.OccurrenceFileName
+                    fullFileName = Occ.OccurrenceFileName
                     Name = RemoveOccNameIndex(Occ.Name)
                 Catch ex As Exception
-                    fullFileName1 = ""
+                    fullFileName = ""
                     Name = RemoveOccNameIndex(Occ.Name)
                 End Try
             End If
@@ -879,23 +879,23 @@ Public Class OccurrenceDocumentInfo
         If Name = "" Then
 
             If Occ.Subassembly Then
-                fullFileName1 = FileNameWithoutMemberName(Occ.OccurrenceFileName)
+                fullFileName = FileNameWithoutMemberName(Occ.OccurrenceFileName)
             Else
 
-                fullFileName1 = Occ.OccurrenceFileName
+                fullFileName = Occ.OccurrenceFileName
             End If
 
             ' Takes everything after the last backslash, e.g. "C:\a\b.asm" gives "b.asm". With no
             ' backslash, LastIndexOf returns -1 and the whole string is kept.
-            Name = fullFileName1.Substring(fullFileName1.LastIndexOf("\") + 1)
+            Name = fullFileName.Substring(fullFileName.LastIndexOf("\") + 1)
 
         End If
 
-        Return fullFileName1
+        Return fullFileName
     End Function
 
     Public Shared Function GetFullFileName(ByVal SubOcc As SubOccurrence, ByVal seVersion As Integer, ByRef Name As String) As String
-        Dim fullFileName1 As String = ""
+        Dim fullFileName As String = ""
         Name = ""
 
         If seVersion >= 221 Then
@@ -907,10 +907,10 @@ Public Class OccurrenceDocumentInfo
             If Name = "" AndAlso SubOcc.HasBodyOverride Then
 
                 Try
-                    fullFileName1 = SubOcc.SubOccurrenceFileName
+                    fullFileName = SubOcc.SubOccurrenceFileName
                     Name = RemoveOccNameIndex(SubOcc.Name)
                 Catch ex As Exception
-                    ' The assignment above threw, so fullFileName1 is still empty here.
+                    ' The assignment above threw, so fullFileName is still empty here.
                     Name = RemoveOccNameIndex(SubOcc.Name)
                 End Try
             End If
@@ -920,17 +920,17 @@ Public Class OccurrenceDocumentInfo
         If Name = "" Then
 
             If SubOcc.Subassembly Then
-                fullFileName1 = FileNameWithoutMemberName(SubOcc.SubOccurrenceFileName)
+                fullFileName = FileNameWithoutMemberName(SubOcc.SubOccurrenceFileName)
             Else
 
-                fullFileName1 = SubOcc.SubOccurrenceFileName
+                fullFileName = SubOcc.SubOccurrenceFileName
             End If
 
-            Name = fullFileName1.Substring(fullFileName1.LastIndexOf("\") + 1)
+            Name = fullFileName.Substring(fullFileName.LastIndexOf("\") + 1)
 
         End If
 
-        Return fullFileName1
+        Return fullFileName
     End Function
 
     ''' <summary>

@@ -603,25 +603,25 @@ Class SEAssemblyParser
     Private Function AddToDocumentDictionary(ByVal ThisOcc As Occurrence, ByVal Level As Integer, ByVal ParseOptions As AssemblyParserOptions, ByVal ParentInfo As OccurrenceNodeInfo, ByVal Parent As OccurrenceDocumentInfo, ByRef doProcessThis As Boolean, ByRef newDocumentFound As Boolean) As OccurrenceDocumentInfo
 
         Dim NewInfo As OccurrenceDocumentInfo = Nothing
-        Dim myFileFullName As String = ""
-        Dim ProcessThis As Boolean = GetOccurrenceProcessingStatus(ThisOcc, ParserOptions, ParentInfo, newDocumentFound, myFileFullName)
+        Dim fileKey As String = ""
+        Dim ProcessThis As Boolean = GetOccurrenceProcessingStatus(ThisOcc, ParserOptions, ParentInfo, newDocumentFound, fileKey)
         ' Level 1 holds the top assembly's own children. Deeper occurrences are kept only if they
         ' are displayed in their subassembly or OverrideHigherLevelExclusion is set.
         If (Level >= 2) Then
             ProcessThis = ProcessThis And (ParseOptions.OverrideHigherLevelExclusion Or ThisOcc.DisplayInSubAssembly)
         End If
         If ProcessThis Then
-            If Not _DocumentInfoDict.ContainsKey(myFileFullName) Then
-                NewInfo = New OccurrenceDocumentInfo(ThisOcc, Level, myFileFullName, ParserOptions.SEVersion)
+            If Not _DocumentInfoDict.ContainsKey(fileKey) Then
+                NewInfo = New OccurrenceDocumentInfo(ThisOcc, Level, fileKey, ParserOptions.SEVersion)
                 If NewInfo.IsValid Then
-                    _DocumentInfoDict.Add(myFileFullName, NewInfo)
+                    _DocumentInfoDict.Add(fileKey, NewInfo)
                 Else
                     ' An invalid document is not stored and the occurrence is skipped. NewInfo is
                     ' still returned, so callers must test doProcessThis rather than Nothing.
                     ProcessThis = False
                 End If
             Else
-                NewInfo = _DocumentInfoDict.Item(myFileFullName)
+                NewInfo = _DocumentInfoDict.Item(fileKey)
             End If
         End If
         If ProcessThis Then
@@ -638,18 +638,18 @@ Class SEAssemblyParser
     Private Function AddToDocumentDictionary(ByVal ThisSubOcc As SubOccurrence, ByVal Level As Integer, ByVal ParseOptions As AssemblyParserOptions, ByVal ParentInfo As OccurrenceNodeInfo, ByVal Parent As OccurrenceDocumentInfo, ByRef doProcessThis As Boolean, ByRef newDocumentFound As Boolean) As OccurrenceDocumentInfo
 
         Dim NewInfo As OccurrenceDocumentInfo = Nothing
-        Dim myFileFullName As String = ""
-        Dim ProcessThis As Boolean = GetSubOccurrenceProcessingStatus(ThisSubOcc, ParserOptions, ParentInfo, newDocumentFound, myFileFullName)
+        Dim fileKey As String = ""
+        Dim ProcessThis As Boolean = GetSubOccurrenceProcessingStatus(ThisSubOcc, ParserOptions, ParentInfo, newDocumentFound, fileKey)
         If ProcessThis Then
-            If Not _DocumentInfoDict.ContainsKey(myFileFullName) Then
-                NewInfo = New OccurrenceDocumentInfo(ThisSubOcc, Level, myFileFullName, ParserOptions.SEVersion)
+            If Not _DocumentInfoDict.ContainsKey(fileKey) Then
+                NewInfo = New OccurrenceDocumentInfo(ThisSubOcc, Level, fileKey, ParserOptions.SEVersion)
                 If NewInfo.IsValid Then
-                    _DocumentInfoDict.Add(myFileFullName, NewInfo)
+                    _DocumentInfoDict.Add(fileKey, NewInfo)
                 Else
                     ProcessThis = False
                 End If
             Else
-                NewInfo = _DocumentInfoDict.Item(myFileFullName)
+                NewInfo = _DocumentInfoDict.Item(fileKey)
             End If
         End If
         If ProcessThis Then
