@@ -330,7 +330,7 @@ namespace VALRETIA.SETool.GeneralTol
 
         RadioButton CreateClassButton(string name, int left)
         {
-            RadioButton rbtn = new RadioButton()
+            return new RadioButton()
             {
                 Anchor = AnchorStyles.Top,
                 Appearance = Appearance.Button,
@@ -356,8 +356,6 @@ namespace VALRETIA.SETool.GeneralTol
                 UseCompatibleTextRendering = true,
                 UseVisualStyleBackColor = false,
             };
-
-            return rbtn;
         }
 
         private void SetClassButtonPositions(Panel buttonPanel, int left, int width)
@@ -521,15 +519,15 @@ namespace VALRETIA.SETool.GeneralTol
         {
             int left = dialogInfo.Left;
             int top = dialogInfo.Top;
-            if (dialogInfo.Width < 300)
-                dialogInfo.Width = 300;
-            if (dialogInfo.Height < 300)
-                dialogInfo.Height = 300;
+            if (dialogInfo.Width < ToolBase.FORM_TOL_MIN_WIDTH)
+                dialogInfo.Width = ToolBase.FORM_TOL_MIN_WIDTH;
+            if (dialogInfo.Height < ToolBase.FORM_TOL_MIN_HEIGHT)
+                dialogInfo.Height = ToolBase.FORM_TOL_MIN_HEIGHT;
             Width = dialogInfo.Width;
             Height = dialogInfo.Height;
 
-            WindowsFormHelper.DefaultLeftOffset = 10;
-            WindowsFormHelper.DefaultTopOffset = 120;
+            WindowsFormHelper.DefaultLeftOffset = ToolBase.FORM_DEF_X;
+            WindowsFormHelper.DefaultTopOffset = ToolBase.FORM_DEF_Y;
 
             WindowsFormHelper.SetFormMode(this,
                                           toolCommandHandler.SEApplication,

@@ -178,9 +178,9 @@ Public Module DimEdFunctions
         Dim Is3dDoc As Boolean
 
         Enabled = True
-        ' Any active document type other than 2 takes the 3D direction path in
+        ' Any active document type other than a draft takes the 3D direction path in
         ' GetDimensionLineDirection.
-        Is3dDoc = (VALRETIATool.SEApplication.ActiveDocumentType <> 2) 'Draft
+        Is3dDoc = (VALRETIATool.SEApplication.ActiveDocumentType <> DocumentTypeConstants.igDraftDocument)
         RetVal = True
 
         With SelectedDim
@@ -1237,14 +1237,14 @@ Public Module DimEdFunctions
     Public Function GetSpecialToolTip(Func As EDimFunctions, TNls As NLS) As String
 
         Dim RetStr As String
-        Dim NlsIndex As Integer
+        Dim NlsError As Integer
         Dim CountString As String
         If Func = EDimFunctions.MultiplyXn Then
             CountString = CType(VALRETIATool.ToolOptions.GetPrivateOptionByType(GetType(ToolPrivateProperties)), ToolPrivateProperties).DimCountNumber
-            RetStr = VALRETIATool.ToolNls.GetNLString("ToolTips.Button" & Format(CInt(Func), "0000"), NlsIndex, CountString)
+            RetStr = VALRETIATool.ToolNls.GetNLString("ToolTips.Button" & Format(CInt(Func), "0000"), NlsError, CountString)
         ElseIf Func = EDimFunctions.MultiplyXnFullCircle Then
             CountString = CType(VALRETIATool.ToolOptions.GetPrivateOptionByType(GetType(ToolPrivateProperties)), ToolPrivateProperties).DimCount360Number
-            RetStr = VALRETIATool.ToolNls.GetNLString("ToolTips.Button" & Format(CInt(Func), "0000"), NlsIndex, CountString)
+            RetStr = VALRETIATool.ToolNls.GetNLString("ToolTips.Button" & Format(CInt(Func), "0000"), NlsError, CountString)
         Else
             RetStr = ""
         End If
