@@ -288,33 +288,27 @@ Public Class VALRETIATool
     ''' The same holds for the following getters.
     ''' </summary>
     Public Function GetCommandText(ByVal i As Short) As String Implements VALRETIAToolInterfaces2.IPBUTool.GetCommandText
-        Dim name As String = _ToolCommands.CommandDefinitions(i).CommandText
-        Return name
+        Return _ToolCommands.CommandDefinitions(i).CommandText
     End Function
 
     Public Function GetCommandDescription(ByVal i As Short) As String Implements VALRETIAToolInterfaces2.IPBUTool.GetCommandDescription
-        Dim descr As String = _ToolCommands.CommandDefinitions(i).CommandToolTip
-        Return descr
+        Return _ToolCommands.CommandDefinitions(i).CommandToolTip
     End Function
 
     Public Function GetCommandStatusBar(ByVal i As Short) As String Implements VALRETIAToolInterfaces2.IPBUTool.GetCommandStatusBar
-        Dim descr As String = _ToolCommands.CommandDefinitions(i).CommandStatusText
-        Return descr
+        Return _ToolCommands.CommandDefinitions(i).CommandStatusText
     End Function
 
     Public Function GetCommandGroup(ByVal i As Short) As String Implements VALRETIAToolInterfaces2.IPBUTool.GetCommandGroup
-        Dim grp As String = _ToolCommands.CommandDefinitions(i).CommandGroup
-        Return grp
+        Return _ToolCommands.CommandDefinitions(i).CommandGroup
     End Function
 
     Public Function GetCommandIconFile(ByVal i As Short) As String Implements VALRETIAToolInterfaces2.IPBUTool.GetCommandIconFile
-        Dim icon As String = _ToolCommands.CommandDefinitions(i).CommandIcon
-        Return icon
+        Return _ToolCommands.CommandDefinitions(i).CommandIcon
     End Function
 
     Public Function GetCommandStyle(ByVal i As Short) As Integer Implements VALRETIAToolInterfaces2.IPBUTool.GetCommandStyle
-        Dim style As Integer = _ToolCommands.CommandDefinitions(i).CommandStyle
-        Return style
+        Return _ToolCommands.CommandDefinitions(i).CommandStyle
     End Function
 
     ''' <summary>

@@ -148,7 +148,6 @@ Class TargetFile
         _LastFileError = ""
         If OutText Is Nothing Then Return True
         Dim outFileName As String
-        Dim ret As Boolean
 
 
         ' In VB a Nothing string equals String.Empty here, so an unset temp name also falls back
@@ -170,8 +169,7 @@ Class TargetFile
         Else
             _LastFileError = String.Format("Directory {0} does not exist", IO.Path.GetDirectoryName(outFileName))
         End If
-        ret = String.IsNullOrEmpty(_LastFileError)
-        Return ret
+        Return String.IsNullOrEmpty(_LastFileError)
     End Function
     Public Sub RenameToFinal()
         _LastFileError = ""

@@ -138,7 +138,6 @@ Friend Module ToolBase
     ''' </summary>
     ''' <param name="Startpath">The local folder from which we start</param>
     Friend Function GetLanguageSource(ByVal Startpath As String) As String
-        Dim retSource As String = ""
         Dim startDirectory As System.IO.DirectoryInfo
         Dim zLanguagePath As String
 
@@ -151,11 +150,10 @@ Friend Module ToolBase
             zLanguagePath = startDirectory.FullName
         End If
         zLanguagePath &= "\Languages"
-        retSource = zLanguagePath
 
         startDirectory = Nothing
 
-        Return retSource
+        Return zLanguagePath
     End Function
 
     Friend Function RegistryPath() As String
