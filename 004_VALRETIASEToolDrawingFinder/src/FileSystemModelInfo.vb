@@ -104,6 +104,6 @@ Friend Class FileSystemModelInfo
         If myAcc.Contains("\") Then
             myAcc = myAcc.Substring(myAcc.LastIndexOf("\") + 1)
         End If
-        Return myAcc = LastSavingUser
+        Return String.Equals(myAcc, LastSavingUser, StringComparison.OrdinalIgnoreCase)
     End Function
 End Class
