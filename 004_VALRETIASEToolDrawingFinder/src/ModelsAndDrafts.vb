@@ -566,7 +566,7 @@ Public Class ModelsAndDrafts
         ' A restore without a matching start leaves fewer than two entries. The bar is then left
         ' as it is, because popping an empty Stack throws InvalidOperationException.
         If ProgressStack.Count >= 2 Then
-            InitProgressBar(ProgressStack.Pop)
+            InitProgressBar(ProgressStack.Pop - 1)
             vl = ProgressStack.Pop
             ' Value is only restored when it fits under the new Maximum, because a progress bar
             ' rejects a Value above Maximum with ArgumentOutOfRangeException.
