@@ -428,6 +428,7 @@ Namespace SolidEdge.Model
                     _QuantityCount = 0
 
                     Try
+                        _QuantityNonGraphic = True
 
                         If occDoc.HasNonGraphicQuantity Then
                             _QuantityValue = CDbl(thisSubOcc.ThisAsOccurrence.NongraphicQuantity)
@@ -643,7 +644,7 @@ Namespace SolidEdge.Model
         Dim sQuantity As String
 
         If Me.QuantityNonGraphic Then
-            If Me.QuantityNonGraphic Then
+            If Me.OccurrenceDocument.HasNonGraphicQuantity Then
                 sQuantity = String.Format("QNG={0}{1}", Me.QuantityValue, Me.QuantityDescription)
             Else
                 sQuantity = String.Format("NG='{0}'", Me.QuantityDescription)
