@@ -199,8 +199,6 @@ Public Class VALRETIATool
         If False And Not (_ToolOptions.HasGlobalPrefs) Then
             _CommandsUnlocked = False
             MsgBox(_Nls.GetNLString("MessageText.ErrorPreferenceFile", rc, New String() {_ToolOptions.GlobalPrefsError}), MsgBoxStyle.Exclamation, "DftMgr")
-        Else
-            _CommandsUnlocked = True
         End If
 
         If _CommandsUnlocked = False And SEApplication IsNot Nothing Then
@@ -372,7 +370,7 @@ Public Class VALRETIATool
         Dim buildInUsed As Boolean = False
         _TCConnection = SE_Teamcenter.GetTCState(_SEApplication)
         _TCWorkspace = SE_Teamcenter.WorkspaceName
-        _SEApplication.Get_Set_UseBiDM_SEOption(True, buildInUsed)
+        If _SEApplication IsNot Nothing Then _SEApplication.Get_Set_UseBiDM_SEOption(True, buildInUsed)
         _ManagedMode = GetManagedMode(_TCConnection, buildInUsed)
 
         _UnlockMessage = ToolHelper.GetConnectMessage(_ManagedMode, _TCConnection, _TCWorkspace, _Nls)
@@ -532,11 +530,14 @@ Public Class VALRETIATool
                 ' Alerts are off while the queued drafts open, so host prompts do not
                 ' interrupt the loop, and are set back to True afterwards.
                 SEApplication.DisplayAlerts = False
-                For Each item As String In ToolBase.ToolPostActionInfo.DraftsToOpen
-                    Documents.Open(item)
-                Next
-                ToolBase.ReleaseCOM(Documents)
-                SEApplication.DisplayAlerts = True
+                Try
+                    For Each item As String In ToolBase.ToolPostActionInfo.DraftsToOpen
+                        Documents.Open(item)
+                    Next
+                Finally
+                    ToolBase.ReleaseCOM(Documents)
+                    SEApplication.DisplayAlerts = True
+                End Try
             End If
             ' The queue is cleared even without an application, so drafts do not carry over to
             ' the next command.

@@ -24,6 +24,9 @@ Public Class JobTests
         Next
         Assert.Null(commands.GetEnvironmentCommands(DraftEnv))
         commands.TerminateTool()
+
+        app.Version = "225.0.0.0"
+        Assert.False(New VALRETIA.SETool.DrawingFinder.VALRETIATool().InitializeToolEx2("en-US", New StandInAddIn(app, Guid.NewGuid()), ""))
     End Sub
 
     <Fact>
