@@ -46,8 +46,8 @@ Friend Class FileOutput
         Dim ret As Boolean = True
         For Each outFile As KeyValuePair(Of String, TargetFile) In _OutFileList
             outFile.Value.DeleteTemp()
-            If Not String.IsNullOrEmpty(LastFileError) Then
-                logger.Error(LastFileError)
+            If Not String.IsNullOrEmpty(outFile.Value.LastFileError) Then
+                logger.Error(outFile.Value.LastFileError)
                 ret = False
                 Exit For
             End If
@@ -62,8 +62,8 @@ Friend Class FileOutput
         Dim ret As Boolean = True
         For Each outFile As KeyValuePair(Of String, TargetFile) In _OutFileList
             outFile.Value.RenameToFinal()
-            If Not String.IsNullOrEmpty(LastFileError) Then
-                logger.Error(LastFileError)
+            If Not String.IsNullOrEmpty(outFile.Value.LastFileError) Then
+                logger.Error(outFile.Value.LastFileError)
                 ret = False
                 Exit For
             End If
