@@ -179,7 +179,7 @@ Friend Class MyProgramOptions
                 Catch ex As Exception
                     ' The found flag is not changed here, so it keeps the value it had before this
                     ' call.
-                    _GlobalPrefsError = LocalText("Preferences.DataError", "Error in data: ", ex.Message)
+                    _GlobalPrefsError = LocalText("Preferences.DataError", "Error in data: {0}", ex.Message)
                     logger.Fatal(_GlobalPrefsError)
                 End Try
             Else
