@@ -458,6 +458,7 @@ Public Class SETransferElement
       End If
 
       If TrOptions.IDFields.Count > 1 Then
+         MyFieldData = New Framework.Interfaces.ITransferOptions.TransferFieldData
          GetElementValue(TrOptions.IDFields.Item(1), MyFieldData)
          Rev = MyFieldData.OutValue
       Else
@@ -507,6 +508,7 @@ Public Class SETransferElement
                   materialTable.GetCurrentGageName(_ModelDoc, sMaterialGage)
                   FieldData.InValue = sMaterialGage
                Catch ex As Exception
+               Finally
                   ToolBase.ReleaseCOM(materialTable)
                End Try
             End If
@@ -725,6 +727,7 @@ Public Class SETransferElement
                Else
                   ' Remains as entered on the dictionary.
                   ' We do not know what delimeter is being used and how ResultValue is interpreted.
+                  _DefaultValue = DefaultV
                End If
 
             Case "double"
@@ -755,6 +758,8 @@ Public Class SETransferElement
                _ValueType = "String"
                If String.IsNullOrEmpty(DefaultV) Then
                   _DefaultValue = ""
+               Else
+                  _DefaultValue = DefaultV
                End If
          End Select
       End Sub

@@ -45,6 +45,12 @@ Public Class JobTests
                 Assert.Equal({&HEF, &HBB, &HBF}, IO.File.ReadAllBytes(file).Take(3).Select(Function(b) CInt(b)))
             Next
         End Using
+        Dim transfer = XDocument.Load(Path.Combine(Path.GetDirectoryName(GetType(Session).Assembly.Location), "GlobalPreferences", "ExpERP.xml")).Root.Element("TransferOptions")
+        transfer.Element("StructureFields").Add(<TransferField><Name>Kind</Name><SourceElement>BL</SourceElement><SourceName>ElementType</SourceName><SourceDefault>Part</SourceDefault></TransferField>)
+        Using s As New Session(transfer:=transfer)
+            s.Export(s.Gearbox())
+            Assert.Equal(TopDownBom.Select(Function(line, i) line & If(i = 0, ";Kind", ";Part")), s.Files()("Bom_TOP-1_B_D.erp"))
+        End Using
     End Sub
 
     <Fact>
