@@ -293,8 +293,9 @@ Friend Class ToolCommands
     '  Analyze activation condition
     ' ----------------------------------------------------------------------
     Public Function GetActivation(ByVal CmdId As Integer, ByVal SEAppl As SolidEdgeFramework_VALRETIA.Application) As Integer
-        Dim DraftDoc As SolidEdgeDraft_VALRETIA.DraftDocument
+        Dim DraftDoc As SolidEdgeDraft_VALRETIA.DraftDocument = Nothing
         Dim models As SolidEdgeDraft_VALRETIA.ModelLinks = Nothing
+        Dim firstLink As SolidEdgeDraft_VALRETIA.ModelLink = Nothing
 
         ' With the activation test off, the command is enabled for every document.
         If Not _TestActivation Then
@@ -320,7 +321,8 @@ Friend Class ToolCommands
                 models = DraftDoc.ModelLinks
 
                 If models.Count > 0 Then
-                    If models.Item(1).ModelType = ModelLinkTypeConstants.igModelTypeAssembly Then
+                    firstLink = models.Item(1)
+                    If firstLink.ModelType = ModelLinkTypeConstants.igModelTypeAssembly Then
                         Return 1
                     ElseIf VALRETIATool.MyOptions.PrefsOutput.DoNodeOutput Then
                         Return 1
@@ -332,7 +334,9 @@ Friend Class ToolCommands
             Catch ex As Exception
 
             Finally
+                ReleaseCOM(firstLink)
                 ReleaseCOM(models)
+                ReleaseCOM(DraftDoc)
             End Try
         End If
 
