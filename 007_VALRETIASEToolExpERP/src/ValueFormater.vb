@@ -41,7 +41,7 @@ Public Class ValueFormater
                 ' Without TargetFormat the stored InValue is passed on. With it, TargetFormat is a
                 ' composite format string, so "ART-{0}" and "42" give "ART-42".
                 If field.TargetFormat = "" Then
-                    fieldData.OutValue = fieldData.InValue
+                    If value IsNot Nothing Then fieldData.OutValue = fieldData.InValue
                 Else
                     fieldData.OutValue = String.Format(field.TargetFormat, value)
                 End If
