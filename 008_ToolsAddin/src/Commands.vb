@@ -157,7 +157,7 @@ Friend Module Commands
 
         If m_AddinTools.ContainsKey(ToolIndex) Then
             Try
-                logger.Debug("Start Tool " & ToolIndex.ToString & " command " & ToolCommandIndex.ToString & " for " & CType(ActiveDoc, SolidEdgeFramework_VALRETIA.SolidEdgeDocument).Name)
+                logger.Debug("Start Tool " & ToolIndex.ToString & " command " & ToolCommandIndex.ToString & " for " & If(ActiveDoc Is Nothing, "", CType(ActiveDoc, SolidEdgeFramework_VALRETIA.SolidEdgeDocument).Name))
                 logger.InfoFormat("Start Tool '{0}' command {1}", m_AddinTools.Item(ToolIndex).ToolName, ToolCommandIndex)
                 m_AddinTools.Item(ToolIndex).Tool.StartCommand(ToolCommandIndex, ActiveDoc)
             Catch ex As Exception
