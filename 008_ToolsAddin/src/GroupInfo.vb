@@ -31,7 +31,7 @@ Friend Class GroupInfo
         CheckIndex = CommandInGroupKey
         Do While CmdList.ContainsKey(CheckIndex) = True
             CheckIndex += 1
-            If CheckIndex > 100 Then Exit Do
+            If CheckIndex > 100 AndAlso Not CmdList.ContainsKey(CheckIndex) Then Exit Do
         Loop
         '+ Add Command
         CmdList.Add(CheckIndex, tmpCommand)
