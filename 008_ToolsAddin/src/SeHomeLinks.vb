@@ -27,6 +27,7 @@ Friend Module SEHomeLinks
         Dim regKey As String = getRegistryPath(CurrentSEVersion)
 
         Dim rkLinksHKCU As RegistryKey = Registry.CurrentUser.OpenSubKey(regKey & "\StartupPage\CurrentLinks")
+        If rkLinksHKCU Is Nothing Then Return
         Dim aLinkKeys() As String = rkLinksHKCU.GetValueNames()
         For Each LinkKey As String In aLinkKeys
         Next
