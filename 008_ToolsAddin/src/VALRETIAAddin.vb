@@ -144,6 +144,7 @@ Public Class VALRETIAAddin
 
         ' Empties the recorded connection points, so a later HookEvents starts from an empty set.
         UnhookAllEvents()
+        EdgeAppEvents = Nothing
 
         logger.Info("After terminate")
     End Sub
