@@ -104,6 +104,12 @@ namespace VALRETIA.Tests
             Assert.Equal(1, exitCode);
             Assert.Contains("MissingRequiredOptionError", output);
             Assert.Equal(new[] { "Bracket.par" }, Directory.GetFiles(dir).Select(Path.GetFileName));
+
+            string junk = Path.Combine(Parts.NewFolder(), "Junk.par");
+            File.WriteAllText(junk, "not a part");
+            (exitCode, output) = Run("-f", junk, "-o", Path.Combine(dir, "cam.par"));
+            Assert.Equal(1, exitCode);
+            Assert.Contains("Cannot open part file", output);
         }
 
         [Fact]

@@ -42,7 +42,11 @@ namespace GenerateCamModel
                 _partDoc = OpenPartFile(_seApplication, args.PartFile);
 
                 if (_partDoc == null)
+                {
+                    _msg.Show(string.Format("Cannot open part file: {0}", args.PartFile), Messages.ESeverity.Error);
+                    System.Environment.ExitCode = 1;
                     return;
+                }
 
                 // Setup general options
                 SetupOptions(_programOptions, _partDoc, args.OutputFileType, toolNLS);
