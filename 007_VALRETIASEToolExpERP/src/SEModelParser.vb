@@ -522,7 +522,7 @@ Public Class SEModelParser
 
     Public Function ReadInputItems() As Boolean Implements VALRETIA.Framework.Interfaces.ITransferInputParser.ReadInputItems
         ' True means a failure was found, and the function returns Not errorFound. Invalid document
-        ' infos and elements with an ErrorText set it. Elements with only a WarningText (ID clashes) do not.
+        ' infos, elements with an ErrorText and any exception set it. Elements with only a WarningText (ID clashes) do not.
         Dim errorFound As Boolean = False
         'option none, Part, assembly
 
@@ -618,7 +618,8 @@ Public Class SEModelParser
             End If
 
         Catch ex As Exception
-
+            errorFound = True
+            ErrText = ex.Message
         End Try
 
 
