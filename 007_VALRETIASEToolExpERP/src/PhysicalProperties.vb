@@ -16,11 +16,10 @@ Public Class PhysicalProperties
         ' Nothing here is the zero value of the status enum.
         If seDoc Is Nothing Then Return Nothing
 
-        ' Only the ordinary part and sheet-metal types are handled here, and the synchronous types
-        ' take the Else branch. GetModels and GetUserPhysicalProp accept both kinds.
-        If seDoc.Type = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igPartDocument Then
+        ' Ordinary and synchronous part and sheet-metal types, as GetModels and GetUserPhysicalProp accept.
+        If seDoc.Type = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igPartDocument Or seDoc.Type = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igSyncPartDocument Then
             Return DirectCast(seDoc, PartDocument).PhysicalPropertiesStatus
-        ElseIf seDoc.Type = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igSheetMetalDocument Then
+        ElseIf seDoc.Type = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igSheetMetalDocument Or seDoc.Type = SolidEdgeFramework_VALRETIA.DocumentTypeConstants.igSyncSheetMetalDocument Then
             Return DirectCast(seDoc, SheetMetalDocument).PhysicalPropertiesStatus
         Else
             Return Nothing
