@@ -124,7 +124,7 @@ namespace VALRETIA.SETool.CamModeler.CAM
 					type = CamWorker.EToleranceType.RadialDim;
 					break;
 				case DimTypeConstants.igOrdinateDim:
-					type = CamWorker.EToleranceType.DiamDim;
+					type = CamWorker.EToleranceType.CoordDim;
 					break;
 				case DimTypeConstants.igAngularDim:
 					type = CamWorker.EToleranceType.AngleDim;
